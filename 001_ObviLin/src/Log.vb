@@ -61,10 +61,12 @@ Public Class Log
     ''' </summary>
     Public Function GetRecordByTickerNameAndErrorCode(ByRef ticker As String, ByRef statusCode As Enums.LogEvent) As LogInfo
 
+        SyncLock (_logQueue.SyncRoot)
         For Each l As LogInfo In _logQueue
 
             If (l.TickerName = ticker) And (l.LogEvent = statusCode) Then Return l
         Next
+        End SyncLock
 
 
         Return Nothing

@@ -199,5 +199,39 @@ Namespace Api.Data
             End Get
         End Property
         Private m_Exchange As String = String.Empty
+
+        ''' <summary>
+        ''' Reads one line of the quotes CSV asked for with f=snl1d1t1c1p2ohgvbart8wj1mepx: symbol, name,
+        ''' last, date, time, change, percent change, open, high, low, volume, bid, ask, P/E, 1y target,
+        ''' 52-week range, market cap, day's range, EPS, previous close, exchange. For example
+        ''' "MSFT","Microsoft Corporation",27.50,"4/5/2013","4:00pm","+0.10","+0.36%",27.40,27.80,27.10,
+        ''' 1234567,27.49,27.51,15.20,32.00,"26.26 - 32.95","230.5B","27.10 - 27.80",1.82,27.40,"NasdaqNM".
+        ''' A line with fewer fields leaves every property at its default.
+        ''' </summary>
+        Friend Sub ParseData(ByVal line As String)
+            Dim f As String() = Utils.SplitCsvLine(line)
+            If f.Length < 21 Then Exit Sub
+            Dim quoteDate As Date
+            Name = f(0)
+            FullName = f(1)
+            Last = Utils.ToNumber(f(2))
+            If Date.TryParse(f(3) & " " & f(4), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, quoteDate) Then QuotekDate = quoteDate
+            Change = f(5)
+            PercentChange = f(6)
+            Open = Utils.ToNumber(f(7))
+            High = Utils.ToNumber(f(8))
+            Low = Utils.ToNumber(f(9))
+            Volume = Utils.ToNumber(f(10))
+            Bid = Utils.ToNumber(f(11))
+            Ask = Utils.ToNumber(f(12))
+            PE = Utils.ToNumber(f(13))
+            OneYearTargetPrice = f(14)
+            FivtyTwoWeekRange = f(15)
+            MarketCap = f(16)
+            DaysRange = f(17)
+            Eps = Utils.ToNumber(f(18))
+            PreviousClose = Utils.ToNumber(f(19))
+            m_Exchange = f(20)
+        End Sub
     End Class
 End Namespace

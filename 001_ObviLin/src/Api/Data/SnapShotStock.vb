@@ -104,7 +104,7 @@ Namespace Api.Data
                     If (firstElement.Text.Contains(GmPreviousClose) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then ' if it has a child b meaning it has a value
                         Dim el As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b)(0), HtmlElement)
                         m_PreviousClose = GetNumberValue(el)
-                    ElseIf (firstElement.Text.Contains(Open) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then ' if it has a child b meaning it has a value
+                    ElseIf (firstElement.Text.Contains(GmOpen) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then ' if it has a child b meaning it has a value
                         Dim el As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b)(0), HtmlElement)
                         m_Open = GetNumberValue(el)
                     ElseIf (firstElement.Text.Contains(GmBid) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True).Count > 1) Then
@@ -117,7 +117,7 @@ Namespace Api.Data
                         Dim el2 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True)(1), HtmlElement)
                         m_Ask = GetNumberValue(el1)
                         m_AskSize = GetNumberValue(el2)
-                    ElseIf (firstElement.Text.Contains(OneYearTargetPrice) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
+                    ElseIf (firstElement.Text.Contains(GmOneYearTargetPrice) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b)(0), HtmlElement)
                         ' Kept as text, not converted to a number.
                         m_OneYearTargetPrice = GetValue(el1)
@@ -149,19 +149,19 @@ Namespace Api.Data
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True)(0), HtmlElement)
                         Dim el2 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True)(1), HtmlElement)
                         m_FivtyTwoWeekRange = GetQuoteRangeValue(el1, el2)
-                    ElseIf (firstElement.Text.Contains(Volume) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True).Count > 0) Then
+                    ElseIf (firstElement.Text.Contains(GmVolume) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True).Count > 0) Then
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span, True)(0), HtmlElement)
                         m_Volume = GetNumberValue(el1)
                     ElseIf (firstElement.Text.Contains(AvgVol) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b)(0), HtmlElement)
                         m_AvgVolume = GetNumberValue(el1)
-                    ElseIf (firstElement.Text.Contains(MarketCap) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span).Count > 0) Then
+                    ElseIf (firstElement.Text.Contains(GmMarketCap) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span).Count > 0) Then
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.span)(0), HtmlElement)
                         m_MarketCap = GetValue(el1)
                     ElseIf (firstElement.Text.Contains(GmPe) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b)(0), HtmlElement)
                         m_PE = GetNumberValue(el1)
-                    ElseIf (firstElement.Text.Contains(Eps) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
+                    ElseIf (firstElement.Text.Contains(GmEps) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
                         Dim el1 As HtmlElement = CType(CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b)(0), HtmlElement)
                         m_Eps = GetNumberValue(el1)
                     ElseIf (firstElement.Text.Contains(DividendYield) And CType(element, HtmlElement).Nodes.FindByName(HtmlElements.b).Count > 0) Then
@@ -285,6 +285,44 @@ Namespace Api.Data
                 Return m_Beta
             End Get
         End Property
+
+#Region "names"
+        ' Element names read by the XML constructor.
+        Private Const Title As String = "Name"
+        Private Const LastTradePriceOnly As String = "LastTradePriceOnly"
+        Private Const DaysHigh As String = "DaysHigh"
+        Private Const DaysLow As String = "DaysLow"
+        Private Const AverageDailyVolume As String = "AverageDailyVolume"
+        Private Const MarketCapitalization As String = "MarketCapitalization"
+        Private Const LastTradeDate As String = "LastTradeDate"
+        Private Const LastTradeTime As String = "LastTradeTime"
+
+        ' Row labels of the two summary tables.
+        Private Const GmPreviousClose As String = "Prev Close:"
+        Private Const GmOpen As String = "Open:"
+        Private Const GmBid As String = "Bid:"
+        Private Const GmAsk As String = "Ask:"
+        Private Const GmOneYearTargetPrice As String = "1y Target Est:"
+        Private Const GmBeta As String = "Beta:"
+        Private Const GmDayRange As String = "Day's Range:"
+        Private Const GM52WeekRange As String = "52wk Range:"
+        Private Const GmVolume As String = "Volume:"
+        Private Const AvgVol As String = "Avg Vol"
+        Private Const GmMarketCap As String = "Market Cap:"
+        Private Const GmPe As String = "P/E"
+        Private Const GmEps As String = "EPS"
+        Private Const DividendYield As String = "Div & Yield:"
+
+        Private Class HtmlElements
+            Public Const td As String = "td"
+            Public Const b As String = "b"
+            Public Const span As String = "span"
+        End Class
+
+        Private Class HtmlAttributes
+            Public Const [class] As String = "class"
+        End Class
+#End Region
 
     End Class
 

@@ -54,6 +54,34 @@ Namespace Api.Data
             m_SnapShotQuote = s
         End Sub
 
+        Friend Sub AddStock(ByVal s As SnapShotStock)
+            SetQuote(s)
+        End Sub
+
+        Friend Sub AddCurrency(ByVal s As SnapShotCurrency)
+            SetQuote(s)
+        End Sub
+
+        Friend Sub AddIndex(ByVal s As SnapShotIndex)
+            SetQuote(s)
+        End Sub
+
+        Friend Sub AddCommodity(ByVal s As SnapShotCommodity)
+            SetQuote(s)
+        End Sub
+
+        Friend Sub AddOption(ByVal s As SnapShotOption)
+            SetQuote(s)
+        End Sub
+
+        Friend Sub AddETF(ByVal s As SnapShotETF)
+            SetQuote(s)
+        End Sub
+
+        Friend Sub AddMutalFund(ByVal s As SnapShotMutalFund)
+            SetQuote(s)
+        End Sub
+
     End Class
 
 End Namespace
