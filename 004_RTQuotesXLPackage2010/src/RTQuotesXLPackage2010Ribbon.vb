@@ -237,7 +237,7 @@ Public Class RTQuotesXLPackage2010Ribbon
         'Мы выберем язык, который соответствует нашей культуре, насколько это возможно
         Dim ecmMatch As EnumCultureMatch = EnumCultureMatch.None
 
-        Dim strPath As String = IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().CodeBase).Remove(0, 6)
+        Dim strPath As String = IO.Path.GetDirectoryName(New Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath)
         ' Ищем возможные варианты для переводов
         Dim lstString As New List(Of String)
         ' Этот вид будет встречаться первым, прежде чем мы проверим больший возможный вариант когда, например, )пробуя fr-CA-L2, мы попробуем fr-CA, потом fr.
