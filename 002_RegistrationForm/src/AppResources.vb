@@ -19,4 +19,19 @@ Friend Module AppResources
     Public ResourceNames As String() = New String() { _
         "" _
       , "" }
+
+    ''' <summary>
+    ''' The dialogs' text with this id ("_" and the id in MlStringContainer) for the current UI
+    ''' culture, or defaultText where the resource holds none.
+    ''' </summary>
+    Public Function Text(ByVal id As Integer, ByVal defaultText As String) As String
+        Dim found As String = mlResMan.GetString("_" & id, Global.System.Threading.Thread.CurrentThread.CurrentUICulture)
+        If found Is Nothing Then Return defaultText
+        Return found
+    End Function
+
+    ''' <summary>RegistrationForm's name for the same lookup as Text.</summary>
+    Public Function Item(ByVal id As Integer, ByVal defaultText As String) As String
+        Return Text(id, defaultText)
+    End Function
 End Module

@@ -163,9 +163,9 @@ Public Class RegistrationForm
 
             MsgError = Nothing
             If Len(TextBoxName.Text) = 0 Then
-                ' With TextErrorField "{field} is required" and label "Name" this gives "Name is
-                ' required"; {field_value} is always blanked because the field is empty.
-                MsgError = Replace(Me.TextErrorField, "{field}", LabelName.Text)
+                ' With TextErrorField "'TEXTREPLICATE' field is mandatory" and label "Name" this gives
+                ' "'Name' field is mandatory"; {field_value} is always blanked because the field is empty.
+                MsgError = Replace(Me.TextErrorField, "TEXTREPLICATE", LabelName.Text)
                 MsgError = Replace(MsgError, "{field_value}", String.Empty)
                 Me.ErrorProvider.SetError(TextBoxName, MsgError)
                 TextBoxName.Focus()
@@ -175,7 +175,7 @@ Public Class RegistrationForm
             End If
 
             If Len(TextBoxEMail.Text) = 0 Then
-                MsgError = Replace(Me.TextErrorField, "{field}", LabelEMail.Text)
+                MsgError = Replace(Me.TextErrorField, "TEXTREPLICATE", LabelEMail.Text)
                 MsgError = Replace(MsgError, "{field_value}", String.Empty)
                 Me.ErrorProvider.SetError(TextBoxEMail, MsgError)
                 TextBoxEMail.Focus()
@@ -185,7 +185,7 @@ Public Class RegistrationForm
             End If
 
             If Len(TextBoxKeyKod.Text) = 0 Then
-                MsgError = Replace(Me.TextErrorField, "{field}", LabelKeyKod.Text)
+                MsgError = Replace(Me.TextErrorField, "TEXTREPLICATE", LabelKeyKod.Text)
                 MsgError = Replace(MsgError, "{field_value}", String.Empty)
                 Me.ErrorProvider.SetError(TextBoxKeyKod, MsgError)
                 TextBoxKeyKod.Focus()
