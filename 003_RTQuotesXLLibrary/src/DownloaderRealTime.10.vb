@@ -150,10 +150,48 @@ Partial Public Class DownloaderRealTime
 #End Region
 
 #Region " LogData View "
+    Private LogRecordsWritten As New HashSet(Of Object)
+    ''' <summary>
+    ''' Appends the records of the loader's log that the last call did not hand over already (the
+    ''' loader starts a new log each round).
+    ''' </summary>
     Private Sub ViewLogDataToSheet(ByRef logData As ArrayList)
+        Try
+            For Each info As ObviLin.LogInfo In logData
+                If Not LogRecordsWritten.Contains(info) Then
+                    ViewOneRecordLogToSheet(RTQuotesXLManager.DecodeLogEven(info.LogEvent), info.TickerName, info.RecordDate)
+                End If
+            Next
+            LogRecordsWritten = New HashSet(Of Object)(logData.Cast(Of Object)())
+        Catch ex As Exception
+        End Try
     End Sub
-    Private Function ViewOneRecordLogToSheet(ByRef strRecord As String) As Boolean
-
+    ''' <summary>
+    ''' When logging is on (RadioButtonFull), appends one row "Date and Time", "Description",
+    ''' "Ticker(s)" below the last record of the log sheet, which is created with these headers.
+    ''' </summary>
+    Private Function ViewOneRecordLogToSheet(ByRef strRecord As String, Optional ByVal strTickers As String = Nothing, Optional ByVal recordDate As Date = Nothing) As Boolean
+        If Not My.Settings.RadioButtonFull Then Return False
+        Try
+            Dim logSheetName As String = CreateSheetName(My.Settings.LogSheetName)
+            If recordDate = Nothing Then recordDate = Date.Now
+            With MyExcelProperties.MyExcel.Worksheets(logSheetName)
+                If String.IsNullOrEmpty(CStr(.Range(addressOutput).Value)) Then
+                    .Range("A1:C1").Value = New Object() {"Date and Time", MLString.ml_string(52, "Description"), MLString.ml_string(53, "Ticker(s)")}
+                End If
+                Dim iRow As Integer = 2
+                While Not String.IsNullOrEmpty(CStr(.Cells(iRow, 1).Value))
+                    iRow += 1
+                End While
+                .Range("A" & iRow & ":C" & iRow).Value = New Object() {recordDate, strRecord, strTickers}
+                For iField As Integer = 0 To NumberFormatLogFilds.Count - 1
+                    .Cells(iRow, iField + 1).NumberFormat = NumberFormatLogFilds(iField)
+                Next
+            End With
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 #End Region
 

@@ -517,7 +517,7 @@ Partial Public Class DownloaderRealTime
                             ' Here the system time is the date of the symbol's ticker_completed
                             ' log record when one exists. It can therefore differ from the
                             ' DateTime.Now used for the same field in the main grid.
-                            Dim logOutput As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(nameSymbol, Enums.LogEvent.ticker_completed)
+                            Dim logOutput As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(nameSymbol, Enums.LogEvent.RequetFinished)
                             If Not logOutput Is Nothing Then
                                 tmpOutput(cycleCounter) = logOutput.RecordDate
                             Else
@@ -559,7 +559,7 @@ Partial Public Class DownloaderRealTime
                         Case rEnums.NaneFields._tradetime
                             tmpOutput(cycleCounter) = parameter.TimeStamp
                         Case rEnums.NaneFields._systemtime
-                            Dim logOutput As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(nameSymbol, Enums.LogEvent.ticker_completed)
+                            Dim logOutput As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(nameSymbol, Enums.LogEvent.RequetFinished)
                             If Not logOutput Is Nothing Then
                                 tmpOutput(cycleCounter) = logOutput.RecordDate
                             Else

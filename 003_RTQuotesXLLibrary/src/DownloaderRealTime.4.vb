@@ -141,7 +141,7 @@ Partial Public Class DownloaderRealTime
                                         ' always filled for a matched ticker.
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             ' With no NewQuote record for this ticker, the cell
                                             ' shows the local time of this update instead.
                                             If dd IsNot Nothing Then
@@ -221,7 +221,7 @@ Partial Public Class DownloaderRealTime
                                         Case rEnums.NaneFields._volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             ' This has the same fallback as the stock branch: the
                                             ' log date when a record exists, otherwise the current
                                             ' local time.
@@ -233,7 +233,7 @@ Partial Public Class DownloaderRealTime
                                     End Select
                                 Next
                             End If
-                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.Option Then
+                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.Options Then
                             ' An option item with no Quote writes no cells.
                             If mydata.Quote IsNot Nothing Then
                                 For i = LBound(MasField) To UBound(MasField)
@@ -313,7 +313,7 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotOption).Volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             If dd IsNot Nothing Then
                                                 MasView(index, i) = dd.RecordDate
                                             Else
@@ -400,7 +400,7 @@ Partial Public Class DownloaderRealTime
                                             'ME(.Volume) As String                       'Colum23
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             If dd IsNot Nothing Then
                                                 MasView(index, i) = dd.RecordDate
                                             Else
@@ -409,7 +409,7 @@ Partial Public Class DownloaderRealTime
                                     End Select
                                 Next
                             End If
-                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.Commodity Then
+                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.Commodities Then
                             ' A commodity item with no Quote writes no cells.
                             If mydata.Quote IsNot Nothing Then
                                 For i = LBound(MasField) To UBound(MasField)
@@ -489,7 +489,7 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotCommodity).Volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             If dd IsNot Nothing Then
                                                 MasView(index, i) = dd.RecordDate
                                             Else
@@ -498,7 +498,7 @@ Partial Public Class DownloaderRealTime
                                     End Select
                                 Next
                             End If
-                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.ETFQuote Then
+                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.ETF Then
                             ' An ETF item with no Quote writes no cells.
                             If mydata.Quote IsNot Nothing Then
                                 For i = LBound(MasField) To UBound(MasField)
@@ -577,7 +577,7 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotETF).Volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             If dd IsNot Nothing Then
                                                 MasView(index, i) = dd.RecordDate
                                             Else
@@ -586,7 +586,7 @@ Partial Public Class DownloaderRealTime
                                     End Select
                                 Next
                             End If
-                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.MutualFund Then
+                        ElseIf mydata.QuoteType = ObviLin.Enums.QuoteType.MutalFunds Then
                             ' A mutual fund item with no Quote writes no cells.
                             If mydata.Quote IsNot Nothing Then
                                 For i = LBound(MasField) To UBound(MasField)
@@ -640,7 +640,7 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotMutalFund).Yield
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.NewQuote)
+                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             If dd IsNot Nothing Then
                                                 MasView(index, i) = dd.RecordDate
                                             Else

@@ -113,7 +113,7 @@ Partial Public Class DownloaderRealTime
 										' start for this ticker. With no such record it falls
 										' back to the current time, which then changes on
 										' every refresh.
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -128,7 +128,7 @@ Partial Public Class DownloaderRealTime
 						End If
 
 
-					ElseIf item.QuoteType = QuoteType.CurrencyPair Then
+					ElseIf item.QuoteType = QuoteType.Currency Then
 
 						If item.Quote IsNot Nothing Then
 
@@ -184,7 +184,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._tradetime
 										outputvalues(i) = CType(CType(item.Quote, SnapShotCurrency), SnapShotQuote).TradeTime
 									Case NaneFields._systemtime
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -198,7 +198,7 @@ Partial Public Class DownloaderRealTime
 
 						End If
 
-					ElseIf item.QuoteType = QuoteType.OptionPair Then
+					ElseIf item.QuoteType = QuoteType.Options Then
 
 						If item.Quote IsNot Nothing Then
 
@@ -244,7 +244,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._volume
 										outputvalues(i) = CType(item.Quote, SnapShotOption).Volume
 									Case NaneFields._systemtime
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -258,7 +258,7 @@ Partial Public Class DownloaderRealTime
 
 						End If
 
-					ElseIf item.QuoteType = QuoteType.Indice Then
+					ElseIf item.QuoteType = QuoteType.Index Then
 
 						If item.Quote IsNot Nothing Then
 
@@ -294,7 +294,7 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = CType(CType(item.Quote, SnapShotIndex), SnapShotQuote).TradeTime
 									Case NaneFields._systemtime
 
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -309,7 +309,7 @@ Partial Public Class DownloaderRealTime
 						End If
 
 
-					ElseIf item.QuoteType = QuoteType.Commodity Then
+					ElseIf item.QuoteType = QuoteType.Commodities Then
 
 						If item.Quote IsNot Nothing Then
 
@@ -355,7 +355,7 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).Volume
 									Case NaneFields._systemtime
 
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -426,7 +426,7 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = CType(item.Quote, SnapShotETF).Volume
 									Case NaneFields._systemtime
 
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -440,7 +440,7 @@ Partial Public Class DownloaderRealTime
 
 						End If
 
-					ElseIf item.QuoteType = QuoteType.MutalFund Then
+					ElseIf item.QuoteType = QuoteType.MutalFunds Then
 
 						If item.Quote IsNot Nothing Then
 
@@ -477,7 +477,7 @@ Partial Public Class DownloaderRealTime
 
 									Case NaneFields._systemtime
 
-										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 										If lg IsNot Nothing Then
 											outputvalues(i) = lg.RecordDate
@@ -557,7 +557,7 @@ Partial Public Class DownloaderRealTime
 
 								' The same session-start lookup is used as for snapshot
 								' quotes, falling back to the current time.
-								Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.SessionStart)
+								Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
 								If lg IsNot Nothing Then
 									outputvalues(i) = lg.RecordDate

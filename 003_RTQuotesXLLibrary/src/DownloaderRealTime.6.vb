@@ -9,50 +9,6 @@ Partial Public Class DownloaderRealTime
 #End Region
 
 #Region "Properties"
-
-    ''' <summary>
-    ''' Список кодов котировок
-    ''' </summary>
-    ''' <value>The ticker array.</value>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Public Property TickerArray As ArrayList
-    ''' <summary>
-    ''' The type web request
-    ''' </summary>
-    ''' <value>The type web request.</value>
-    ''' <returns></returns>
-    Public Property WebRequest As rEnums.TypeWebRequest
-    ''' <summary>
-    ''' Sheet name for output
-    ''' </summary>
-    ''' <value>The name of the output sheet.</value>
-    ''' <returns></returns>
-    Public Property OutputSheetName As String
-    ''' <summary>
-    ''' Name sheet name for output vertical data
-    ''' </summary>
-    ''' <value>The sheet name for output vertical data.</value>
-    ''' <returns></returns>
-    Public Property VerticalOutputSheetName As String
-    ''' <summary>
-    ''' The title source of data
-    ''' </summary>
-    ''' <value>The title source of data.</value>
-    ''' <returns></returns>
-    Public Property TitleSourceOfData As String
-    ''' <summary>
-    ''' Interval updating, seconds
-    ''' </summary>
-    ''' <value>The interval update.</value>
-    ''' <returns></returns>
-    Public Property IntervalUpdate As Integer
-    ''' <summary>
-    ''' Limitation of the number of returned lines
-    ''' </summary>
-    ''' <value>The limit number of rows.</value>
-    ''' <returns></returns>
-    Public Property LimitNumberOfRowsTo As Integer
 #End Region
 
 #Region "Functions download data"
@@ -111,7 +67,7 @@ Partial Public Class DownloaderRealTime
                                     ' The time of the last logged successful load for this ticker
                                     ' is used. Date.Now is used only when the log has no such
                                     ' record.
-                                    result = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(name, LogEvent.SuccessfulLoadRealTimeData)
+                                    result = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(name, LogEvent.RequetFinished)
                                     If result IsNot Nothing Then
                                         MasView(iRow, iField) = result.RecordDate
                                     Else
@@ -209,29 +165,29 @@ Partial Public Class DownloaderRealTime
             CreateMasViewANDMasField(MasFieldPosition.Count)
             Dim TitleSourceData = MLString.ml_string(50, "Data source: ") & TitleSourceOfData
             ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, TitleSourceData)
-            Dim interval As AlphavantageRealTimeData.Intervals = AlphavantageRealTimeData.Intervals.IntervalDaily
+            Dim interval As AlphavantageRealTimeData.Intervals = AlphavantageRealTimeData.Intervals.none
             Dim iInterval As Integer = 60
             ' 1, 5, 15, 30 and 60 select the matching minute interval, and iInterval holds the
             ' same span in seconds, e.g. 15 gives 900. Any other value, including 0, selects daily
             ' with iInterval -1.
             Select Case IntervalUpdate
                 Case "1"
-                    interval = AlphavantageRealTimeData.Intervals.Interval1minute
+                    interval = AlphavantageRealTimeData.Intervals.min1
                     iInterval = 60
                 Case "5"
-                    interval = AlphavantageRealTimeData.Intervals.Interval5minute
+                    interval = AlphavantageRealTimeData.Intervals.min5
                     iInterval = 300
                 Case "15"
-                    interval = AlphavantageRealTimeData.Intervals.Interval15minute
+                    interval = AlphavantageRealTimeData.Intervals.min15
                     iInterval = 900
                 Case "30"
-                    interval = AlphavantageRealTimeData.Intervals.Interval30minute
+                    interval = AlphavantageRealTimeData.Intervals.min30
                     iInterval = 1800
                 Case "60"
-                    interval = AlphavantageRealTimeData.Intervals.Interval1Hour
+                    interval = AlphavantageRealTimeData.Intervals.min60
                     iInterval = 3600
                 Case Else
-                    interval = AlphavantageRealTimeData.Intervals.IntervalDaily
+                    interval = AlphavantageRealTimeData.Intervals.none
                     iInterval = -1
             End Select
             ' Only the two Alphavantage sources use interval, iInterval and the API key. The

@@ -288,9 +288,9 @@ Partial Public Class DownloaderRealTime
             ' Only the two request types below write anything. Any other type still sets and
             ' clears the lock.
             mLock = True
-            If requestType = ObviLin.Enums.RealTimeRequestType.StockQuotesWithFactSet Then
+            If requestType = ObviLin.Enums.RealTimeRequestType.Summary Then
                 InovokeSnapShotDataBuffer(list)
-            ElseIf requestType = ObviLin.Enums.RealTimeRequestType.filterECN Then
+            ElseIf requestType = ObviLin.Enums.RealTimeRequestType.ECN Then
                 InvokeEcnDataBuffer(list)
             End If
             mLock = False
@@ -309,16 +309,16 @@ Partial Public Class DownloaderRealTime
     ''' Puts the web error message into the sheet log. DoEvents then processes pending window
     ''' messages so the workbook stays responsive.
     ''' </summary>
-    Private Sub _mainLoader_OnWebExceptionEvent(ByVal exception As System.Net.WebException, ByVal request As ObviLin.Api.Requests.AxdlRequest)
+    Private Sub _mainLoader_OnWebExceptionEvent(ByVal exception As System.Net.WebException, ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
         ViewOneRecordLogToSheet(exception.Message)
         Application.DoEvents()
     End Sub
 
-    Private Sub _mainLoader_OnTimedOutEvent(ByVal request As ObviLin.Api.Requests.AxdlRequest)
+    Private Sub _mainLoader_OnTimedOutEvent(ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
         Application.DoEvents()
     End Sub
 
-    Private Sub _mainLoader_OnRequestStartEvent(ByVal request As ObviLin.Api.Requests.AxdlRequest)
+    Private Sub _mainLoader_OnRequestStartEvent(ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
         Application.DoEvents()
     End Sub
 
@@ -340,7 +340,7 @@ Partial Public Class DownloaderRealTime
     ''' buffered data held by the loader is used instead. Exceptions from any write end here and are
     ''' not rethrown.
     ''' </summary>
-    Private Sub _mainLoader_OnRequestFinnishedEvent(ByVal request As ObviLin.Api.Requests.AxdlRequest)
+    Private Sub _mainLoader_OnRequestFinnishedEvent(ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
         Try
             If TypeOf (request) Is LoadYahooRealTimeDataRequest Then
                 Dim resp As LoadYahooRealTimeDataResponse = request.Response
@@ -357,7 +357,7 @@ Partial Public Class DownloaderRealTime
                 Else
                     InvokeAVBatchRealTimeDataBuffer()
                 End If
-            ElseIf TypeOf (request) Is LoadMnsShapShotDataRequest Then
+            ElseIf TypeOf (request) Is LoadMsnShapShotDataRequest Then
                 ' Unlike the two branches above, the null check for MSN is done inside
                 ' InvokeMsnSnapShotData.
                 Dim resp As LoadMsnShapShotDataResponse = request.Response
@@ -787,7 +787,7 @@ Partial Public Class DownloaderRealTime
                         Case rEnums.NaneFields._systemtime
                             ' Uses the date of the ticker's last error-free log record.
                             ' DateTime.Now is used only when there is no such record.
-                            Dim logrec As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(ticker, ObviLin.Enums.LogEvent.NoError)
+                            Dim logrec As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(ticker, ObviLin.Enums.LogEvent.RequetFinished)
                             If logrec IsNot Nothing Then
                                 NewoutputFields(i) = logrec.RecordDate
                             Else
@@ -810,7 +810,7 @@ Partial Public Class DownloaderRealTime
     ''' Prefers the response title and falls back to the exception message. Nothing is logged when
     ''' the request, or both its response and exception, are Nothing.
     ''' </summary>
-    Private Sub InvokeLogData(ByVal request As ObviLin.Api.Requests.AxdlRequest)
+    Private Sub InvokeLogData(ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
         If request IsNot Nothing AndAlso request.Response IsNot Nothing Then
             ViewOneRecordLogToSheet(request.Response.Title)
         ElseIf request IsNot Nothing AndAlso request.Exception IsNot Nothing Then

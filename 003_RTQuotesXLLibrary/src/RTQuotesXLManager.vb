@@ -1724,7 +1724,7 @@ Public Class RTQuotesXLManager
         Dim mLookAt As Excel.XlLookAt = Excel.XlLookAt.xlPart
         Dim mLookin As Excel.XlFindLookIn = Excel.XlFindLookIn.xlFormulas
         Dim mSearchOrder As Excel.XlSearchOrder = Excel.XlSearchOrder.xlByRows
-        Dim mSearchDirection As Excel.XlSearchDirection = Excel.XlSearchDirection.xlNext
+        Dim mSearchDirection As Excel.XlSearchDirection = Excel.XlSearchDirection.xlPrevious
 
         With MyExcel.Worksheets(SheetName)
             Dim cellLastCell As String = .Range(startAddress).SpecialCells(mSpecialCells)(False, False, Excel.XlReferenceStyle.xlA1)
@@ -1786,11 +1786,11 @@ line1:
         Select Case logEven
             Case LogEvent.RequestStarted
                 Return textRequestStarted
-            Case LogEvent.RequestFinished
+            Case LogEvent.RequetFinished
                 Return textRequetFinished
-            Case LogEvent.RequestTimedOut
+            Case LogEvent.RequestTimeOuted
                 Return textRequestTimeOuted
-            Case LogEvent.RequestCancelled
+            Case LogEvent.RequestCanceled
                 Return textRequestCanceled
             Case LogEvent.RequestAborted
                 Return textRequestAborted
@@ -1875,11 +1875,11 @@ line1:
                 If indexPerodUpdate1 > 0 Then
                     Dim TextUpdate As String
                     Dim indexPerodUpdate2 As Integer = 0
-                    indexPerodUpdate2 = InStr((index + Len(textUpdate)), TitleRTQSheetName, textSek, vbTextCompare)
+                    indexPerodUpdate2 = InStr((index + Len(RTQuotesXLManager.textUpdate)), TitleRTQSheetName, textSek, vbTextCompare)
                     If indexPerodUpdate2 > 0 Then
-                        TextUpdate = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(textUpdate), indexPerodUpdate2 - (indexPerodUpdate1 + Len(textUpdate)))
+                        TextUpdate = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(RTQuotesXLManager.textUpdate), indexPerodUpdate2 - (indexPerodUpdate1 + Len(RTQuotesXLManager.textUpdate)))
                     Else
-                        TextUpdate = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(textUpdate))
+                        TextUpdate = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(RTQuotesXLManager.textUpdate))
                     End If
                     If IsNumeric(TextUpdate) Then
                         UpdateSheet = CInt(TextUpdate)
@@ -2227,7 +2227,7 @@ line1:
                 ' Appends each entry followed by a blank line. The hour uses the 12-hour "hh"
                 ' format without AM/PM. The milliseconds come from the fraction of Timer; for
                 ' example, 45296.123 gives "123".
-                My.Computer.FileSystem.WriteAllText(strPathToFolder, String.Format("[{0}]: {1}{2}{2}", Format(Now(), "MM/dd/yyyy hh:mm:ss") & "." & Right(Format(Timer, "#0.000"), 3), strText, vbNewLine), True)
+                My.Computer.FileSystem.WriteAllText(strPathToFolder, String.Format("[{0}]: {1}{2}{2}", Format(Now(), "MM/dd/yyyy hh:mm:ss") & "." & Right(Format(DateAndTime.Timer, "#0.000"), 3), strText, vbNewLine), True)
             End If
 
 

@@ -171,7 +171,7 @@ Partial Class RTQuotesXLShortForm
         resources.ApplyResources(Me.ComboBoxSourceOfData, "ComboBoxSourceOfData")
         Me.ComboBoxSourceOfData.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboBoxSourceOfData.FormattingEnabled = True
-        Me.ComboBoxSourceOfData.Items.AddRange(New Object() {resources.GetString("ComboBoxSourceOfData.Items"), resources.GetString("ComboBoxSourceOfData.Items1"), resources.GetString("ComboBoxSourceOfData.Items2"), resources.GetString("ComboBoxSourceOfData.Items3")})
+        Me.ComboBoxSourceOfData.Items.AddRange(New Object() {resources.GetString("ComboBoxSourceOfData.Items"), resources.GetString("ComboBoxSourceOfData.Items1")})
         Me.ComboBoxSourceOfData.Name = "ComboBoxSourceOfData"
         '
         'LabelSourceOfData

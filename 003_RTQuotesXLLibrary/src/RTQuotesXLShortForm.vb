@@ -280,7 +280,7 @@ Public Class RTQuotesXLShortForm
                 Case 0
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAlphavantageSnapShotData, AppSet.CheckedAlphavantage, AppSet.CheckedAlphavantageVertical)
                 Case 1
-                    RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAVBatchRealTimeData, AppSet.CheckedAlphavantage, AppSet.CheckedAlphavantageVertical)
+                    RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAVBatchRealTimeData, AppSet.CheckedAVBatch, AppSet.CheckedAlphavantageVertical)
             End Select
             AppSet = Nothing
         End If
@@ -372,11 +372,11 @@ Public Class RTQuotesXLShortForm
         ' designer values until this runs.
         LoadAppSettings()
 
-        'Open API tab and disable Start button if AlphaVantage is selected and APIKey is not there.
-        If ComboBoxSourceOfData.SelectedItem = "Alpha Vantage" And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
+        'Open API tab and disable Start button if an Alpha Vantage source is selected and APIKey is not there.
+        If ComboBoxSourceOfData.SelectedIndex > -1 And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
             TabDownloader.SelectedTab = Me.TabDownloader.TabPages("TabPage3") ' Make API tab active
             ButtonStart.Enabled = False  ' Disable Start button until APIKey is inserted
-        ElseIf ComboBoxSourceOfData.SelectedItem = "Alpha Vantage" And (Not String.IsNullOrEmpty(My.Settings.ApiKey) And My.Settings.ApiKey <> Nothing) And ButtonStart.Enabled = False Then
+        ElseIf ComboBoxSourceOfData.SelectedIndex > -1 And (Not String.IsNullOrEmpty(My.Settings.ApiKey) And My.Settings.ApiKey <> Nothing) And ButtonStart.Enabled = False Then
             ButtonStart.Enabled = True   ' Enable Start button, APIKey is already filled in
         End If
     End Sub
@@ -577,8 +577,8 @@ Public Class RTQuotesXLShortForm
             ' checks for the newly chosen source.
             _CheckedField = Nothing
             LoadCheckListBoxFieldsOutput()
-            'Open API tab if AlphaVantage is selected and APIKey is not there.
-            If ComboBoxSourceOfData.SelectedItem = "Alpha Vantage" And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
+            'Open API tab if an Alpha Vantage source is selected and APIKey is not there.
+            If ComboBoxSourceOfData.SelectedIndex > -1 And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
                 TabDownloader.SelectedTab = Me.TabDownloader.TabPages("TabPage3") ' Make API tab active
             End If
         End If
@@ -1138,7 +1138,7 @@ L0:
     Private Sub TextBox1_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtApiKey.TextChanged
         ' This applies only while no key is saved. The typed key is saved on closing, and only
         ' trimmed then.
-        If ComboBoxSourceOfData.SelectedItem = "Alpha Vantage" And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
+        If ComboBoxSourceOfData.SelectedIndex > -1 And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
             If String.IsNullOrEmpty(txtApiKey.Text) Then
                 ButtonStart.Enabled = False
             Else
