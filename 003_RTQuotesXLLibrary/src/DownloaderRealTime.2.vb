@@ -514,7 +514,7 @@ Partial Public Class DownloaderRealTime
                         Case rEnums.NaneFields._volume
                             tmpOutput(cycleCounter) = parameter.Volume
                         Case rEnums.NaneFields._systemtime
-                            ' Here the system time is the date of the symbol's ticker_completed
+                            ' Here the system time is the date of the symbol's request-finished
                             ' log record when one exists. It can therefore differ from the
                             ' DateTime.Now used for the same field in the main grid.
                             Dim logOutput As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(nameSymbol, Enums.LogEvent.RequetFinished)

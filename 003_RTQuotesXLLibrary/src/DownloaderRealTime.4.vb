@@ -136,13 +136,13 @@ Partial Public Class DownloaderRealTime
                                             'ME(.Volume) As String                       'Colum23
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotStock).Volume
                                         ' The system-time column takes the record date of the
-                                        ' NewQuote log entry for this ticker. When the log returns
+                                        ' request-finished log entry for this ticker. When the log returns
                                         ' nothing, it uses the local clock, so this column is
                                         ' always filled for a matched ticker.
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
                                             Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
-                                            ' With no NewQuote record for this ticker, the cell
+                                            ' With no request-finished record for this ticker, the cell
                                             ' shows the local time of this update instead.
                                             If dd IsNot Nothing Then
                                                 MasView(index, i) = dd.RecordDate

@@ -37,7 +37,7 @@ Partial Public Class DownloaderRealTime
 				' The row has ColumnsOutput slots, indexed in step with ListColumnsOutput, so
 				' the list needs at least that many entries. When ColumnsOutput is 0 the array
 				' is empty and the loop does not run. For example, columns _name, _last and
-				' _systemtime give {key, Last, session start or now}.
+				' _systemtime give {key, Last, request finished or now}.
 				Dim outputvalues((ColumnsOutput - 1)) As Object
 				If item IsNot Nothing Then
 
@@ -109,8 +109,8 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = CType(item.Quote, SnapShotStock).Volume
 									Case NaneFields._systemtime
 
-										' The system-time column shows the logged session
-										' start for this ticker. With no such record it falls
+										' The system-time column shows the logged finish of
+										' this ticker's request. With no such record it falls
 										' back to the current time, which then changes on
 										' every refresh.
 										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
@@ -555,7 +555,7 @@ Partial Public Class DownloaderRealTime
 								outputvalues(i) = item.Quote.Volume
 							Case NaneFields._systemtime
 
-								' The same session-start lookup is used as for snapshot
+								' The same request-finished lookup is used as for snapshot
 								' quotes, falling back to the current time.
 								Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
