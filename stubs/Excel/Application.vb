@@ -42,18 +42,6 @@ Public Class Workbooks
         Return book
     End Function
 
-    Public ReadOnly Property Count As Integer
-        Get
-            Return _books.Count
-        End Get
-    End Property
-
-    Default Public ReadOnly Property Item(Index As Object) As Workbook
-        Get
-            Return _books(CInt(Index) - 1)
-        End Get
-    End Property
-
     Friend ReadOnly Property Active As Workbook
         Get
             If _books.Count = 0 Then Return Nothing

@@ -17,7 +17,6 @@ Public Enum XlCellType
 End Enum
 
 Public Enum XlLookAt
-    xlWhole = 1
     xlPart = 2
 End Enum
 
@@ -31,7 +30,6 @@ Public Enum XlSearchOrder
 End Enum
 
 Public Enum XlSearchDirection
-    xlNext = 1
     xlPrevious = 2
 End Enum
 
@@ -46,7 +44,6 @@ End Enum
 Public Enum XlFormatConditionOperator
     xlGreater = 5
     xlLess = 6
-    xlGreaterEqual = 7
 End Enum
 
 Public Enum XlConditionValueTypes

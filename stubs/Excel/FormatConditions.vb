@@ -18,8 +18,8 @@ Public Class FormatConditions
         End Get
     End Property
 
-    Public Function Add(Type As XlFormatConditionType, Optional [Operator] As Object = Nothing, Optional Formula1 As Object = Nothing, Optional Formula2 As Object = Nothing, Optional [String] As Object = Nothing, Optional TextOperator As Object = Nothing, Optional DateOperator As Object = Nothing, Optional ScopeType As Object = Nothing) As Object
-        Dim condition As New FormatCondition() With {.Type = Type, .Operator = [Operator], .Formula1 = Formula1, .Formula2 = Formula2}
+    Public Function Add(Type As XlFormatConditionType, Optional [Operator] As Object = Nothing, Optional Formula1 As Object = Nothing) As Object
+        Dim condition As New FormatCondition() With {.Type = Type, .Operator = [Operator], .Formula1 = Formula1}
         List.Add(condition)
         Return condition
     End Function
@@ -46,7 +46,6 @@ Public Class FormatCondition
     Public Property Type As XlFormatConditionType
     Public Property [Operator] As Object
     Public Property Formula1 As Object
-    Public Property Formula2 As Object
     Public ReadOnly Property Font As New Font(New FormatStore(Nothing, ""))
 End Class
 

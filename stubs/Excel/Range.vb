@@ -282,38 +282,29 @@ Public Class Range
     End Function
 
     ''' <summary>
-    ''' The first cell of the range after After (in SearchOrder and SearchDirection, wrapping round) whose text
-    ''' matches What (wildcards * and ?; whole or part as LookAt says); Nothing when none does.
+    ''' The cell found by searching the range backwards (xlPrevious, the only direction the add-in asks for) from
+    ''' After, its first cell, for text like What (wildcards * and ?, part of the text, any case): so the search
+    ''' wraps round to the last matching cell in SearchOrder. Nothing when none matches.
     ''' </summary>
-    Public Function Find(What As Object, Optional After As Object = Nothing, Optional LookIn As Object = Nothing, Optional LookAt As Object = Nothing, Optional SearchOrder As Object = Nothing, Optional SearchDirection As XlSearchDirection = XlSearchDirection.xlNext, Optional MatchCase As Object = Nothing, Optional MatchByte As Object = Nothing, Optional SearchFormat As Object = Nothing) As Range
+    Public Function Find(What As Object, Optional After As Object = Nothing, Optional LookIn As Object = Nothing, Optional LookAt As Object = Nothing, Optional SearchOrder As Object = Nothing, Optional SearchDirection As Object = Nothing, Optional MatchCase As Object = Nothing, Optional MatchByte As Object = Nothing, Optional SearchFormat As Object = Nothing) As Range
         Dim byColumns As Boolean = SearchOrder IsNot Nothing AndAlso CInt(SearchOrder) = XlSearchOrder.xlByColumns
-        Dim caseSensitive As Boolean = MatchCase IsNot Nothing AndAlso CBool(MatchCase)
-        Dim pattern As String = CStr(What).Replace("[", "[[]").Replace("#", "[#]")
-        If LookAt Is Nothing OrElse CInt(LookAt) <> XlLookAt.xlWhole Then pattern = "*" & pattern & "*"
-        If Not caseSensitive Then pattern = pattern.ToLowerInvariant()
-        Dim startCell As Range = If(After Is Nothing, New Range(_sheet, _row1, _col1, _row1, _col1), DirectCast(After, Range))
+        Dim pattern As String = ("*" & CStr(What).Replace("[", "[[]").Replace("#", "[#]") & "*").ToLowerInvariant()
         Dim orderOf = Function(r As Integer, c As Integer) If(byColumns, CLng(c) * (Worksheet.MaxRows + 1) + r, CLng(r) * (Worksheet.MaxColumns + 1) + c)
-        Dim start As Long = orderOf(startCell.Row, startCell.Column)
-        Dim found As New List(Of KeyValuePair(Of Long, Range))
+        Dim last As Range = Nothing
+        Dim lastOrder As Long = -1
         SyncLock _sheet.CellMap
             For Each kv In _sheet.CellMap
                 If kv.Value.Value Is Nothing Then Continue For
                 Dim r As Integer = CInt(kv.Key \ (Worksheet.MaxColumns + 1))
                 Dim c As Integer = CInt(kv.Key Mod (Worksheet.MaxColumns + 1))
                 If r < _row1 OrElse r > _row2 OrElse c < _col1 OrElse c > _col2 Then Continue For
-                Dim text As String = CStr(kv.Value.Value)
-                If Not caseSensitive Then text = text.ToLowerInvariant()
-                If text Like pattern Then found.Add(New KeyValuePair(Of Long, Range)(orderOf(r, c), New Range(_sheet, r, c, r, c)))
+                If CStr(kv.Value.Value).ToLowerInvariant() Like pattern AndAlso orderOf(r, c) > lastOrder Then
+                    lastOrder = orderOf(r, c)
+                    last = New Range(_sheet, r, c, r, c)
+                End If
             Next
         End SyncLock
-        If found.Count = 0 Then Return Nothing
-        found.Sort(Function(a, b) a.Key.CompareTo(b.Key))
-        If SearchDirection = XlSearchDirection.xlPrevious Then
-            Dim before = found.FindLast(Function(f) f.Key < start)
-            Return If(before.Value, found(found.Count - 1).Value)
-        End If
-        Dim nextOne = found.Find(Function(f) f.Key > start)
-        Return If(nextOne.Value, found(0).Value)
+        Return last
     End Function
 
 End Class

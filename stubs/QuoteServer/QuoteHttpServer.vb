@@ -66,7 +66,7 @@ Public Class QuoteHttpServer
                 If parts.Length < 3 OrElse Not parts(2).StartsWith("HTTP/") Then
                     status = 400
                     body = "Bad request"
-                ElseIf parts(0) <> "GET" AndAlso parts(0) <> "HEAD" Then
+                ElseIf parts(0) <> "GET" Then
                     status = 405
                     body = "Method not allowed"
                 Else
@@ -80,7 +80,7 @@ Public Class QuoteHttpServer
                                          status, Reason(status), contentType, bytes.Length)
                 Dim headBytes = Encoding.ASCII.GetBytes(head)
                 stream.Write(headBytes, 0, headBytes.Length)
-                If parts(0) <> "HEAD" Then stream.Write(bytes, 0, bytes.Length)
+                stream.Write(bytes, 0, bytes.Length)
                 stream.Flush()
                 If Log IsNot Nothing Then Log.WriteLine("{0:HH:mm:ss} {1} -> {2}", Date.Now, requestLine, status)
             Catch ex As IOException
@@ -103,8 +103,7 @@ Public Class QuoteHttpServer
     Private Function Answer(target As String, ByRef status As Integer, ByRef contentType As String) As String
         Dim path As String = target
         Dim query As String = String.Empty
-        If target.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse
-           target.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then
+        If target.StartsWith("http://", StringComparison.OrdinalIgnoreCase) Then
             Dim u As New Uri(target)
             path = u.AbsolutePath
             query = u.Query.TrimStart("?"c)

@@ -1,4 +1,0 @@
-' Part of the maker's own library (not to be had): DownloaderRealTime.4.vb imports this class and
-' uses none of its members, so it only has to exist.
-Public Class AboutLibClass
-End Class
