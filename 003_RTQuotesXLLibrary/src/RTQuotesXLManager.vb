@@ -1727,7 +1727,7 @@ Public Class RTQuotesXLManager
         Dim mSearchDirection As Excel.XlSearchDirection = Excel.XlSearchDirection.xlPrevious
 
         With MyExcel.Worksheets(SheetName)
-            Dim cellLastCell As String = .Range(startAddress).SpecialCells(mSpecialCells)(False, False, Excel.XlReferenceStyle.xlA1)
+            Dim cellLastCell As String = .Range(startAddress).SpecialCells(mSpecialCells).Address(False, False, Excel.XlReferenceStyle.xlA1)
             Dim LastValue As String = .Range(cellLastCell).Value
             'check last cell
             If cellLastCell = "A1" Then
@@ -1737,7 +1737,7 @@ Public Class RTQuotesXLManager
                 Dim LastColumn As Integer = .Range(startAddress, .Range(startAddress).SpecialCells(mSpecialCells)).Cells.Find(What:="*", After:=.Range(startAddress), LookAt:=mLookAt, LookIn:=mLookin, SearchOrder:=Excel.XlSearchOrder.xlByColumns, SearchDirection:=mSearchDirection, MatchCase:=False).Column
                 GotoLastCell = .Cells(LastRow, LastColumn).Address(False, False)
             Else
-                GotoLastCell = .Range(startAddress).SpecialCells(mSpecialCells)(False, False, Excel.XlReferenceStyle.xlA1)
+                GotoLastCell = .Range(startAddress).SpecialCells(mSpecialCells).Address(False, False, Excel.XlReferenceStyle.xlA1)
             End If
         End With
         Exit Function

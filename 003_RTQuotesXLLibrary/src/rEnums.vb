@@ -143,7 +143,7 @@ Public Class rEnums
             Case "close"
                 Return NaneFields._previousclose
 
-            Case "fullName"
+            Case "fullname"
                 Return NaneFields._fullname
 
             Case "exchange"

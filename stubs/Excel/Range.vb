@@ -87,16 +87,6 @@ Public Class Range
         End Get
     End Property
 
-    ''' <summary>
-    ''' The default member called with Address's three arguments (RowAbsolute, ColumnAbsolute, ReferenceStyle),
-    ''' as the add-in calls it on SpecialCells' result: gives the address.
-    ''' </summary>
-    Default Public ReadOnly Property Item(RowAbsolute As Object, ColumnAbsolute As Object, ReferenceStyle As Object) As Object
-        Get
-            Return Address(RowAbsolute, ColumnAbsolute, CType(ReferenceStyle, XlReferenceStyle))
-        End Get
-    End Property
-
     ''' <summary>"B4" or "B4:D8" (A1 style), with "$" where absolute.</summary>
     Public ReadOnly Property Address(Optional RowAbsolute As Object = True, Optional ColumnAbsolute As Object = True, Optional ReferenceStyle As XlReferenceStyle = XlReferenceStyle.xlA1, Optional External As Object = False, Optional RelativeTo As Object = Nothing) As String
         Get

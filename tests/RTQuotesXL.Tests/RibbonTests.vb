@@ -123,10 +123,20 @@ Public Class RibbonTests
         Assert.StartsWith("RTQuotesXLShortForm|", shown(1))
     End Sub
 
-    ''' <summary>The click reaches Help.ShowHelp with RTQuotesXL.chm beside the add-in; Mono's ShowHelp shows nothing.</summary>
+    ''' <summary>
+    ''' Help opens RTQuotesXL.chm beside the add-in (Mono's ShowHelp shows nothing): the file is there and its
+    ''' directory names the topics the dialog's "?" opens.
+    ''' </summary>
     <Fact>
-    Public Sub Help_ReachesShowHelpWithoutError()
+    Public Sub Help_OpensTheHelpFileBesideTheAddInWithTheDialogsTopics()
         Find(Of RibbonButton)(CreateRibbon(), "btnHelp").PerformClick()
+
+        Dim dir As String = Path.GetDirectoryName(New Uri(GetType(RTQuotesXLPackage2010Ribbon).Assembly.CodeBase).LocalPath)
+        Dim chm As String = System.Text.Encoding.ASCII.GetString(File.ReadAllBytes(Path.Combine(dir, "RTQuotesXL.chm")))
+        Assert.StartsWith("ITSF", chm)
+        For Each topic In {"Introduction", "Tickers", "Parameters", "Preferences"}
+            Assert.Contains("/HTMLs/" & topic & ".htm", chm)
+        Next
     End Sub
 
 End Class
