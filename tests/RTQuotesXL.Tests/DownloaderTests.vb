@@ -136,8 +136,8 @@ Public Class DownloaderTests
                        Assert.Equal("IBM", Cell(app, "Quotes", "A4"))
                        Assert.True(CDbl(ws.Range("C3").Value) > 0, Cell(app, "Quotes", "C3"))
                        ' The stand-in server names each ticker "<ticker> Inc." (the summary page adds " (<ticker>)").
-                       Dim suffix = If(source = rEnums.TypeWebRequest.WebYahooServerSummaryQuotes, " Inc. ({0})", " Inc.")
-                       Assert.Equal({"MSFT" & String.Format(suffix, "MSFT"), "IBM" & String.Format(suffix, "IBM")},
+                       Dim fullName = Function(t As String) t & " Inc." & If(source = rEnums.TypeWebRequest.WebYahooServerSummaryQuotes, " (" & t & ")", "")
+                       Assert.Equal({fullName("MSFT"), fullName("IBM")},
                                     {Cell(app, "Quotes", "B3"), Cell(app, "Quotes", "B4")})
                        Assert.Equal(ColorTranslator.ToOle(Color.FromArgb(255, 128, 128)), CInt(ws.Range("A1").Interior.Color))
                        Assert.Equal(2, app.ActiveWorkbook.Worksheets.Count)
