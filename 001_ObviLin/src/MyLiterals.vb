@@ -21,7 +21,7 @@ Public Class MyLiterals
     Public Const vsNav As String = "NAV"
     Public Const vsNetAss As String = "Net Assets:"
     Public Const vsYtdReturn As String = "YTD Return"
-    Public Const vslastTradedPrice As String = "Yield"
+    Public Const vsYield As String = "Yield"
     Public Const vsPrevSettlement As String = "Prev Settlement:"
     Public Const vsOpenInterest As String = "Open Interest:"
     Public Const vsExpDate As String = "Expire Date:"

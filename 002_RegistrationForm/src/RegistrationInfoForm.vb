@@ -74,6 +74,7 @@ Public Class RegistrationInfoForm
             .TextRegistrationSuccessfull = Me.TextRegistrationSuccessfull
             .TextTitleProject = Me.TextTitleProject
             .ShowDialog()
+            .Dispose()
         End With
 
         ' This form closes once the registration dialog returns, whatever that dialog's outcome.

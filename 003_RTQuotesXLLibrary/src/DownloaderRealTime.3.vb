@@ -197,9 +197,9 @@ Partial Public Class DownloaderRealTime
     Private Function ReturnNumberFormatsField(ByRef indexField As NaneFields) As String
         ' Fields not listed below, such as _ticker, get "General".
         ReturnNumberFormatsField = "General"
-        ' For example, _DecimalPlaceFormat 2 gives "# ### ### ##0.00", while 0 leaves a
-        ' trailing dot. A negative value makes New String throw.
-        Dim fmt As String = "# ### ### ##0." & New String("0"c, _DecimalPlaceFormat)
+        ' For example, _DecimalPlaceFormat 2 gives "# ### ### ##0.00" and 0 gives "# ### ### ##0".
+        ' A negative value makes New String throw.
+        Dim fmt As String = ("# ### ### ##0." & New String("0"c, _DecimalPlaceFormat)).TrimEnd("."c)
         Select Case indexField
             Case NaneFields._name, NaneFields._fivtytwoweekrange, NaneFields._marketcap, NaneFields._daysrange, NaneFields._fullname
                 ReturnNumberFormatsField = "General"

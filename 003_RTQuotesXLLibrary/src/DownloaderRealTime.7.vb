@@ -28,8 +28,8 @@ Partial Public Class DownloaderRealTime
             ReDim MasView(ListCount, iView)
             ReDim MasField(iView)
             Dim sNumberFormat As String
-            ' With _DecimalPlaceFormat = 2 this gives "# ### ### ##0.00".
-            sNumberFormat = "# ### ### ##0." + New String("0"c, _DecimalPlaceFormat)
+            ' With _DecimalPlaceFormat = 2 this gives "# ### ### ##0.00", and with 0 "# ### ### ##0".
+            sNumberFormat = ("# ### ### ##0." + New String("0"c, _DecimalPlaceFormat)).TrimEnd("."c)
             ' ListNumberFormats gets exactly one entry per selected column, in column order, so
             ' its index matches iField.
             ListNumberFormats.Clear()
@@ -46,9 +46,10 @@ Partial Public Class DownloaderRealTime
                                 NaneFields._divyield, NaneFields._contractRange, NaneFields._netAssets,
                                   NaneFields._yield
                                 ListNumberFormats.Add("General")
-                            Case NaneFields._ticker, NaneFields._quotekdate, NaneFields._tradetime,
-                                      NaneFields._expireDate
+                            Case NaneFields._ticker, NaneFields._quotekdate, NaneFields._tradetime
                                 ListNumberFormats.Add("[$-F400]h:mm:ss AM/PM")
+                            Case NaneFields._expireDate
+                                ListNumberFormats.Add("[$-409]dd-MMM-yyyy;@")
 
                             Case NaneFields._systemtime
                                 ListNumberFormats.Add("[$-F400]h:mm:ss AM/PM")

@@ -94,8 +94,8 @@ Public Class RTQuotesXLForm
     ''' <remarks></remarks>
     Private Sub LoadAppSettings()
 
-        ' Any exception ends loading silently. Controls after the failing step keep their designer
-        ' values, and FlagLoadItemCheck may stay False, which disables the checkbox handlers.
+        ' Any exception ends loading and is shown. Controls after the failing step keep their
+        ' designer values, and FlagLoadItemCheck is set True so the checkbox handlers work.
         Try
             ' Init Variables
             StartRealTimeValue = False
@@ -144,8 +144,8 @@ Public Class RTQuotesXLForm
 
                 CreateListSourseOfDate()
 
-                If .SourceOfData < 0 Then
-                    ComboBoxSourceOfData.SelectedIndex = 4
+                If .SourceOfData < 0 OrElse .SourceOfData >= ComboBoxSourceOfData.Items.Count Then
+                    ComboBoxSourceOfData.SelectedIndex = 0
                 Else
                     ComboBoxSourceOfData.SelectedIndex = .SourceOfData
                 End If
@@ -177,10 +177,13 @@ Public Class RTQuotesXLForm
                 EnableButtonFinish()
 
                 EnableAddVerticallQuotes()
+                EnableTableStyle()
 
             End With
 
         Catch ex As Exception
+            FlagLoadItemCheck = True
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "RTQuotesXL")
         End Try
 
     End Sub
@@ -795,7 +798,7 @@ Public Class RTQuotesXLForm
         Dim Count As Integer
         Try
             ' A count of 0 shows no message. A read failure inside ImportFileToDataGrid is
-            ' swallowed and also returns 0.
+            ' shown there and also returns 0.
             If OpenFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Count = ImportFileToDataGrid(OpenFileDialog.FileName)
                 If Count > 0 Then
@@ -836,11 +839,13 @@ Public Class RTQuotesXLForm
                 End If
             Next
 
-            ' Count is returned only when the whole file was read. After an exception the function
-            ' returns 0, even though rows added before the failure stay in the grid.
+            ' Count is returned only when the whole file was read. After an exception, which is
+            ' shown, the function returns 0, even though rows added before the failure stay in the
+            ' grid.
             ImportFileToDataGrid = Count
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "RTQuotesXL")
         End Try
     End Function
 
@@ -1130,10 +1135,10 @@ Err:
                                             Select Case ComboBoxSourceOfData.SelectedIndex
 
                                                 Case 4
-                                                    If (CountVerticalSheet > 40 And NumericUpDownUpdate.Value < 45) _
+                                                    If ((CountVerticalSheet > 40 And NumericUpDownUpdate.Value < 45) _
                                                         Or (CountVerticalSheet > 30 And NumericUpDownUpdate.Value < 25) _
                                                         Or (CountVerticalSheet > 20 And NumericUpDownUpdate.Value < 5) _
-                                                        Or CountVerticalSheet > 50 _
+                                                        Or CountVerticalSheet > 50) _
                                                         AndAlso MsgBox(Text, vbYesNo + vbInformation, "RTQuotesXL") = vbNo Then
                                                         Exit Sub
                                                     End If
@@ -1230,9 +1235,13 @@ Err:
         Me.CheckBoxLimitNumberOfRowsTo.Text = MLString.ml_string(6, "Limit number of rows to")
         Me.CheckBoxTableStyle.Text = MLString.ml_string(41, "Table Style")
         Me.Column1.HeaderText = MLString.ml_string(115, "Output fields")
-        Me.ComboBoxSourceOfData.Items(0) = MLString.ml_string(14, "Yahoo! Finance (Free 15-m.delayed quotes)")
-        Me.ComboBoxSourceOfData.Items(1) = MLString.ml_string(15, "Yahoo! Finance (Summary quotes)")
-        Me.ComboBoxSourceOfData.Items(2) = MLString.ml_string(16, "Yahoo! Finance (Order Book quotes)")
+        ' Only the designer's three Yahoo items are renamed; the list that CreateListSourseOfDate
+        ' fills holds the Alpha Vantage item alone and keeps its name.
+        If Me.ComboBoxSourceOfData.Items.Count > 2 Then
+            Me.ComboBoxSourceOfData.Items(0) = MLString.ml_string(14, "Yahoo! Finance (Free 15-m.delayed quotes)")
+            Me.ComboBoxSourceOfData.Items(1) = MLString.ml_string(15, "Yahoo! Finance (Summary quotes)")
+            Me.ComboBoxSourceOfData.Items(2) = MLString.ml_string(16, "Yahoo! Finance (Order Book quotes)")
+        End If
         Me.GroupBoxLogFile.Text = MLString.ml_string(26, "Log file")
         Me.Label1.Text = MLString.ml_string(36, "=>")
         Me.Label2.Text = MLString.ml_string(5, "Simbols loatding")
@@ -1328,7 +1337,7 @@ Err:
 
     Private Sub DataGridViewFields_RowHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridViewFields.RowHeaderMouseClick
         If e.RowIndex > -1 And e.ColumnIndex = -1 Then
-            If e.RowIndex <> DataGridViewTickers.RowCount Then
+            If e.RowIndex <> DataGridViewFields.RowCount Then
                 CheckRowsDataGridViewFields(e.RowIndex, FlRow)
 
                 If FlRow = rEnums.LightStatus.TurnedOn Then

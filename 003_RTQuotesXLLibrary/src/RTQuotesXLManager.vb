@@ -1091,7 +1091,7 @@ Public Class RTQuotesXLManager
                 For rowIndex As Integer = 1 To .Rows.Count
                     mTempStrTicker = UCase(.Item(0, rowIndex - 1).Value)
                     ' A row is skipped only when its ticker is a single character with code 0.
-                    If Len(mTempStrTicker) <> 1 Or Asc(mTempStrTicker) <> 0 Then
+                    If Len(mTempStrTicker) <> 1 OrElse Asc(mTempStrTicker) <> 0 Then
                         TextSave = mTempStrTicker & ":"
                         For columnIndex As Integer = 1 To .Columns.Count - 1
                             Dim ColumnName As String = .Columns(columnIndex).Name.ToString
@@ -1256,7 +1256,7 @@ Public Class RTQuotesXLManager
                 For rowIndex As Integer = 1 To .Rows.Count
                     mTempStrTicker = UCase(.Item(0, rowIndex - 1).Value)
 
-                    If Len(mTempStrTicker) <> 1 Or Asc(mTempStrTicker) <> 0 Then
+                    If Len(mTempStrTicker) <> 1 OrElse Asc(mTempStrTicker) <> 0 Then
                         TextSave = mTempStrTicker & ":" & TextField
                         _DataGrid.Add(TextSave)
                     End If
@@ -2155,7 +2155,7 @@ line1:
                             strChecked = ListColumnToString(listUroven, TypeSourseDate)
                             ' The vertical string is sized to the horizontal one, so both hold one
                             ' flag per entry of the source's display array.
-                            strCheckedVertical = ListColumnToStringVerticall(_DataGrid, Len(strChecked))
+                            strCheckedVertical = ListColumnToStringVerticall(_DataGrid, Len(strChecked), TypeSourseDate)
                             IntervalUpdate = UpdateSheet
 
                             Return True
@@ -2173,7 +2173,7 @@ line1:
     ''' Builds the vertical flag string from the on/off states of the saved records. Any error is
     ''' shown in a message box and Nothing is returned.
     ''' </summary>
-    Private Function ListColumnToStringVerticall(ByRef DataGrid As ArrayList, ByRef mLen As Integer) As String
+    Private Function ListColumnToStringVerticall(ByRef DataGrid As ArrayList, ByRef mLen As Integer, ByRef IndexWeb As TypeWebRequest) As String
         Dim myFindRow As Integer
         Dim strBlock As String
         Dim strBlockSb As StringBuilder
@@ -2187,27 +2187,24 @@ line1:
             strBlock = "1" & strBlock
             strBlockSb = New StringBuilder(strBlock)
             ' Flags are merged across all tickers: a field becomes "1" if any ticker has it on.
-            ' Example with mLen 4 and the records "A:x<TAB>1<TAB>0;y<TAB>2<TAB>1;" and
-            ' "B:x<TAB>1<TAB>1;y<TAB>2<TAB>0;": the result is "1110". The position comes from the
-            ' order of fields in the record, not from the stored column number.
+            ' The position is the field's index in the source's display array, found through
+            ' ListColumnToString, not the order of fields in the record. Example on the 15-minute
+            ' source with the records "A:last<TAB>1<TAB>1;" and "B:last<TAB>1<TAB>0;": the
+            ' result is "101" followed by 17 zeros.
             For Each item As String In DataGrid
                 myFindRow = InStr(item, ":", vbTextCompare)
                 If myFindRow > 0 Then
                     Dim ArraySTIcker() As String = Split(Mid(item, myFindRow + 1), ";")
-                    myFindColumn = 1
                     For Each itemTickerWebFields As String In ArraySTIcker
                         Dim ArrayTickerWebField() As String = Split(itemTickerWebFields, vbTab)
                         If IsArray(ArrayTickerWebField) Then
                             If Len(ArrayTickerWebField(0)) > 0 And ArrayTickerWebField.Count = 3 Then
+                                myFindColumn = ListColumnToString(New List(Of String) From {ReturnNameColumnField(ArrayTickerWebField(0), IndexWeb)}, IndexWeb).IndexOf("1")
                                 If ArrayTickerWebField(2) = "1" Then
                                     strBlockSb.Chars(myFindColumn) = "1"
                                 End If
                             End If
                         End If
-                        ' The trailing ";" leaves an empty last element. It fails the three-part
-                        ' check but still advances the position, which does no harm because it
-                        ' comes last.
-                        myFindColumn += 1
                     Next
                 End If
             Next
@@ -2245,6 +2242,7 @@ line1:
         With regKey
             If regKey IsNot Nothing Then
                 Dim strPathToFolder As String = regKey.GetValue("Path")
+                regKey.Close()
 
                 If Not String.IsNullOrEmpty(strPathToFolder) Then
                     Return strPathToFolder

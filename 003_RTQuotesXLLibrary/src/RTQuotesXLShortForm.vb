@@ -98,8 +98,8 @@ Public Class RTQuotesXLShortForm
 
     'Load settings
     Private Sub LoadAppSettings()
-        ' Any exception stops the rest of the load silently. Controls already set keep their new
-        ' values, and the remaining ones keep their earlier values.
+        ' Any exception stops the rest of the load and is shown. Controls already set keep their
+        ' new values, and the remaining ones keep their earlier values.
         Try
             StartRealTimeValue = False
             Dim AppSet As My.MySettings = My.Settings
@@ -132,7 +132,7 @@ Public Class RTQuotesXLShortForm
             ' stored and compared elsewhere refer to this order.
             CreateListSourseOfDate()
             If AppSet.SourceOfData < 0 Then
-                ComboBoxSourceOfData.SelectedIndex = 4
+                ComboBoxSourceOfData.SelectedIndex = 0
             Else
                 ComboBoxSourceOfData.SelectedIndex = AppSet.SourceOfData
             End If
@@ -212,13 +212,14 @@ Public Class RTQuotesXLShortForm
             RTQuotesXLManager.DataGridCount(DataGridViewTickers, lblCount)
             EnableButtonFinish()
             EnableAddVerticallQuotes()
-            ' This runs after the fields grid is filled. It overwrites every vertical-tape check
-            ' with the state of CheckBoxAddVerticalQuotes, so vertical selections loaded from
-            ' settings do not survive loading.
-            CreateColumnsDataGridViewTickers()
+            ' This runs after the fields grid is filled. Without vertical tapes it clears every
+            ' vertical-tape check; with them, the vertical selections loaded from settings stay.
+            If Not CheckBoxAddVerticalQuotes.Checked Then CreateColumnsDataGridViewTickers()
 
             AppSet = Nothing
         Catch ex As Exception
+            FlagLoadItemCheck = True
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "RTQuotesXL")
         End Try
     End Sub
 
@@ -236,7 +237,7 @@ Public Class RTQuotesXLShortForm
             Case 0
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedAlphavantage, AppSet.CheckedAlphavantageVertical)
             Case 1
-                RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedAVBatch, AppSet.CheckBoxAddVerticalQuotes)
+                RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedAVBatch, AppSet.CheckedAVBatchVertical)
         End Select
         AppSet = Nothing
     End Sub
@@ -280,7 +281,7 @@ Public Class RTQuotesXLShortForm
                 Case 0
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAlphavantageSnapShotData, AppSet.CheckedAlphavantage, AppSet.CheckedAlphavantageVertical)
                 Case 1
-                    RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAVBatchRealTimeData, AppSet.CheckedAVBatch, AppSet.CheckedAlphavantageVertical)
+                    RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAVBatchRealTimeData, AppSet.CheckedAVBatch, AppSet.CheckedAVBatchVertical)
             End Select
             AppSet = Nothing
         End If
@@ -368,8 +369,8 @@ Public Class RTQuotesXLShortForm
 
     Private Sub DownloaderXLForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' LoadAppSettings sets Start through EnableButtonFinish first. The Alpha Vantage checks
-        ' below then override that state. The Load handler is empty, so the controls hold their
-        ' designer values until this runs.
+        ' below then turn it off while no API key is saved. The Load handler is empty, so the
+        ' controls hold their designer values until this runs.
         LoadAppSettings()
 
         'Open API tab and disable Start button if an Alpha Vantage source is selected and APIKey is not there.
@@ -377,7 +378,7 @@ Public Class RTQuotesXLShortForm
             TabDownloader.SelectedTab = Me.TabDownloader.TabPages("TabPage3") ' Make API tab active
             ButtonStart.Enabled = False  ' Disable Start button until APIKey is inserted
         ElseIf ComboBoxSourceOfData.SelectedIndex > -1 And (Not String.IsNullOrEmpty(My.Settings.ApiKey) And My.Settings.ApiKey <> Nothing) And ButtonStart.Enabled = False Then
-            ButtonStart.Enabled = True   ' Enable Start button, APIKey is already filled in
+            EnableButtonFinish()   ' APIKey is already filled in: Start follows the tickers list
         End If
     End Sub
 
@@ -402,7 +403,7 @@ Public Class RTQuotesXLShortForm
         Try
             If OpenFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 CountTickers = ImportFileToDataGrid(OpenFileDialog.FileName)
-                ' A count of 0, from an empty file or a read error, shows no message.
+                ' A count of 0 shows no message. A read error is shown inside ImportFileToDataGrid.
                 If CountTickers > 0 Then
                     MsgBox(Replace(RTQuotesXLManager.textImportListTickers, "'TEXTREPLICATE'", CountTickers.ToString, 1, -1, CompareMethod.Binary), MsgBoxStyle.Information, "RTQuotesXL")
                     EnableGroupButtonGorizontal()
@@ -447,10 +448,10 @@ Public Class RTQuotesXLShortForm
             Next
             CountImport = CountFillRow
 
-            ' Any read error is swallowed and the function returns 0.
+            ' A read error is shown and the function returns 0.
             ImportFileToDataGrid = CountImport
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "RTQuotesXL")
         End Try
     End Function
 
@@ -935,7 +936,7 @@ L0:
     Private Sub DataGridViewFields_RowHeaderMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DataGridViewFields.RowHeaderMouseClick
         If e.RowIndex > -1 And e.ColumnIndex = -1 Then
             'not last row
-            If e.RowIndex <> DataGridViewTickers.RowCount Then
+            If e.RowIndex <> DataGridViewFields.RowCount Then
                 ' FlRow is shared by all row headers and flips after each click, like FlColumn.
                 CheckRowsDataGridViewFields(e.RowIndex, FlRow)
 
@@ -1123,7 +1124,7 @@ L0:
         ElseIf Me.TabDownloader.SelectedIndex = 2 Then
             strHelpFile = "HTMLs/Preferences.htm"
         End If
-        Dim helpPath As String = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase), "RTQuotesXL.chm")
+        Dim helpPath As String = Path.Combine(Path.GetDirectoryName(New Uri(Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath), "RTQuotesXL.chm")
         Help.ShowHelp(Me, helpPath, HelpNavigator.Topic, strHelpFile)
 
     End Sub
@@ -1142,7 +1143,7 @@ L0:
             If String.IsNullOrEmpty(txtApiKey.Text) Then
                 ButtonStart.Enabled = False
             Else
-                ButtonStart.Enabled = True
+                EnableButtonFinish()
             End If
         End If
     End Sub

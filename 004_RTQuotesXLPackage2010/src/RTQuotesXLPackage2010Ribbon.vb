@@ -229,6 +229,7 @@ Public Class RTQuotesXLPackage2010Ribbon
         fm = New AboutLibrary.AboutForm()
         fm.AssemblyInfoProgect = My.Application.Info
         fm.ShowDialog()
+        fm.Dispose()
     End Sub
 #End Region
 
@@ -438,7 +439,7 @@ Public Class RTQuotesXLPackage2010Ribbon
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles btnHelp.Click
         Dim openPath As String
 
-        openPath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase), "RTQuotesXL.chm")
+        openPath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(New Uri(Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath), "RTQuotesXL.chm")
 
         ' Display the help.
         Help.ShowHelp(Nothing, openPath, HelpNavigator.TableOfContents)

@@ -117,18 +117,9 @@ Public Class DownloaderTests
     Public Sub UpdateOnceFillsTheTickerRowsOfAWorkbookSource(source As rEnums.TypeWebRequest)
         OnUiThread(Sub()
                        Dim app = FreshStart()
-                       RTQuotesXLManager.LoadAllConstantLanguage()
                        Dim m As New RTQuotesXLManager()
                        Dim title = {RTQuotesXLManager.ArrayYahooOrderBookQuotes, RTQuotesXLManager.ArrayMSNMoneySnapShotData, RTQuotesXLManager.ArrayYahoo15M, RTQuotesXLManager.ArrayYahooSummaryQuotes}(source - 2)
-                       Dim name = {RTQuotesXLManager.textYahooServerOrderBookQuotes, RTQuotesXLManager.textMSNMoneyServer, RTQuotesXLManager.textYahooServerFree15mDelayedQuotes, RTQuotesXLManager.textYahooServerSummaryQuotes}(source - 2)
-                       app.ActiveWorkbook.Worksheets.Add().Name = "Quotes"
-                       Dim ws = Sheet(app, "Quotes")
-                       ws.Range("A1").Value = "Data source: " & name & "/ Update interval: 30 seс."
-                       For c = 1 To title.Length
-                           ws.Cells(2, c).Value = title(c - 1)
-                       Next
-                       ws.Range("A3").Value = "MSFT"
-                       ws.Range("A4").Value = "IBM"
+                       Dim ws = QuotesSheet(app, source, title, "MSFT", "IBM")
                        Settings.RadioButtonFull = False ' logging off: no log sheet
                        Dim d As New DialogDriver()
                        d.Run(Sub() Assert.True(m.RunUpdateOnce()))
@@ -141,6 +132,20 @@ Public Class DownloaderTests
                                     {Cell(app, "Quotes", "B3"), Cell(app, "Quotes", "B4")})
                        Assert.Equal(ColorTranslator.ToOle(Color.FromArgb(255, 128, 128)), CInt(ws.Range("A1").Interior.Color))
                        Assert.Equal(2, app.ActiveWorkbook.Worksheets.Count)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateOnceShowsAFuturesExpiryAsADate()
+        OnUiThread(Sub()
+                       Dim app = FreshStart()
+                       Dim ws = QuotesSheet(app, rEnums.TypeWebRequest.WebYahooServerSummaryQuotes, {"Ticker", "Expire Date"}, "CL=F")
+                       Settings.RadioButtonFull = False
+                       Dim d As New DialogDriver()
+                       d.Run(Sub() Assert.True(New RTQuotesXLManager().RunUpdateOnce()))
+                       Pump(Function() Not String.IsNullOrEmpty(Cell(app, "Quotes", "B3")))
+                       Assert.Equal(DayOfWeek.Friday, CDate(ws.Range("B3").Value).DayOfWeek)
+                       Assert.Equal("[$-409]dd-MMM-yyyy;@", CStr(ws.Range("B3").NumberFormat))
                    End Sub)
     End Sub
 

@@ -126,6 +126,22 @@ Friend Module Ui003
         Return result
     End Function
 
+    ''' <summary>A "Quotes" sheet as a user leaves it: the source's title in A1, the headers in row 2, tickers in column A.</summary>
+    Public Function QuotesSheet(app As XlApp, source As rEnums.TypeWebRequest, headers As String(), ParamArray tickers As String()) As Object
+        RTQuotesXLManager.LoadAllConstantLanguage()
+        Dim name = {RTQuotesXLManager.textYahooServerOrderBookQuotes, RTQuotesXLManager.textMSNMoneyServer, RTQuotesXLManager.textYahooServerFree15mDelayedQuotes, RTQuotesXLManager.textYahooServerSummaryQuotes}(source - 2)
+        app.ActiveWorkbook.Worksheets.Add().Name = "Quotes"
+        Dim ws = app.ActiveWorkbook.Worksheets("Quotes")
+        ws.Range("A1").Value = "Data source: " & name & "/ Update interval: 30 seс."
+        For c = 1 To headers.Length
+            ws.Cells(2, c).Value = headers(c - 1)
+        Next
+        For r = 1 To tickers.Length
+            ws.Cells(r + 2, 1).Value = tickers(r - 1)
+        Next
+        Return ws
+    End Function
+
     Public Function Tickers(f As RTQuotesXLShortForm) As List(Of String)
         Return f.DataGridViewTickers.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToList()
     End Function

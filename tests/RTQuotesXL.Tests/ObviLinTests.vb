@@ -131,4 +131,31 @@ Public Class ObviLinTests
         Assert.Equal("1,190.00 - 1,210.00", index.DaysRange)
     End Sub
 
+    <Fact>
+    Public Sub SummaryPageOfAFundKeepsYieldAndYearToDateReturnApart()
+        Dim response As New LoadYahooSnapShotDataResponse(New Manager(), "VFIAX")
+        response.Parse(SummaryPage("<tr><th>Yield:</th><td>1.50%</td></tr>", "<tr><th>YTD Return:</th><td>+8.20%</td></tr>"))
+        Dim fund As SnapShotMutalFund = response.SnapShotData.Quote
+        Assert.Equal("1.50%", fund.Yield)
+        Assert.Equal("+8.20%", fund.YtdReturn)
+    End Sub
+
+    <Fact>
+    Public Sub StockDocumentFillsEveryNamedElement()
+        Dim doc = Xml.Linq.XDocument.Parse("<query><results><Name content=""Microsoft""/><LastTradePriceOnly content=""27.50""/><DaysHigh content=""27.80""/>" &
+                                           "<DaysLow content=""27.10""/><Volume content=""1200""/><AverageDailyVolume content=""900""/><MarketCapitalization content=""230.5B""/>" &
+                                           "<Open content=""27.45""/><PreviousClose content=""27.40""/><change content=""+0.10""/><LastTradeDate content=""4/5/2013""/><LastTradeTime content=""4:00pm""/></results></query>")
+        Dim stock As New SnapShotStock(doc)
+        Assert.Equal(1200D, stock.Volume)
+        Assert.Equal(27.45D, stock.Open)
+        Assert.Equal(27.4D, stock.PreviousClose)
+        Assert.Equal(New Date(2013, 4, 5, 16, 0, 0, DateTimeKind.Utc).ToLocalTime(), stock.TradeTime)
+    End Sub
+
+    <Fact>
+    Public Sub DividendLineWithoutAnAmountGivesNone()
+        Assert.Equal(0D, New YahooDividend("").Dividend)
+        Assert.Equal(0.23D, New YahooDividend("2013-04-05,0.23").Dividend)
+    End Sub
+
 End Class

@@ -118,6 +118,63 @@ Public Class ShortFormTests
     End Sub
 
     <Fact>
+    Public Sub AnUnsetSourceOpensOnTheFirstSourceWithTheSavedTickers()
+        OnUiThread(Sub()
+                       FreshStart()
+                       Settings.SourceOfData = -1
+                       Dim seen As String = Nothing
+                       RunManager(Dialog(Sub(f) seen = f.ComboBoxSourceOfData.SelectedIndex & "|" & String.Join(",", Tickers(f))))
+                       Assert.Equal("0|MSFT,IBM", seen)
+                   End Sub)
+    End Sub
+
+    Private Shared Function VerticalChecks(f As RTQuotesXLShortForm) As String
+        Return String.Concat(f.DataGridViewFields.Rows.Cast(Of DataGridViewRow)().Select(Function(r) If(CBool(r.Cells(2).Value), "1", "0")))
+    End Function
+
+    ''' <summary>The AV batch vertical checks load and save under their own setting, and an empty ticker row loses no ticker.</summary>
+    <Fact>
+    Public Sub ClosingSavesTheAVBatchVerticalChecksAndTheTickersBesideAnEmptyRow()
+        OnUiThread(Sub()
+                       FreshStart()
+                       RTQuotesXLManager.LoadFieldsOneStartRTQuotesXL()
+                       Settings.SourceOfData = 1
+                       Settings.CheckBoxAddVerticalQuotes = True
+                       Settings.CheckedAVBatchVertical = "10010"
+                       Dim loaded As String = Nothing
+                       Dim saved As ArrayList = Nothing
+                       RunManager(Dialog(Sub(f)
+                                             loaded = VerticalChecks(f)
+                                             f.DataGridViewFields.Rows(1).Cells(2).Value = True
+                                             f.DataGridViewTickers.Rows.Add("")
+                                             saved = RTQuotesXLManager.SaveDataGridViewToArrayList(f.DataGridViewTickers, rEnums.TypeWebRequest.AVBatchRealTime)
+                                         End Sub))
+                       Assert.Equal("10010", loaded)
+                       Assert.Equal(3, saved.Count)
+                       Settings.Reload()
+                       Assert.Equal("11010", Settings.CheckedAVBatchVertical)
+                       Assert.True(Settings.CheckBoxAddVerticalQuotes)
+                       Assert.Equal({"MSFT:", "IBM:"}, Settings.ArrayDataGridViev.Cast(Of String)().Take(2).Select(Function(t) t.Substring(0, t.IndexOf(":") + 1)))
+                   End Sub)
+    End Sub
+
+    ''' <summary>A workbook's vertical sheet marks its fields by their place in the source's list, whatever the columns shown.</summary>
+    <Fact>
+    Public Sub AWorkbooksVerticalSheetMarksItsFieldsInTheDialog()
+        OnUiThread(Sub()
+                       Dim app = FreshStart()
+                       RTQuotesXLManager.LoadFieldsOneStartRTQuotesXL()
+                       Settings.CheckBoxAddVerticalQuotes = True
+                       QuotesSheet(app, rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes, {"Ticker", "Last Trade"}, "MSFT")
+                       app.ActiveWorkbook.Worksheets.Add().Name = "V(MSFT)"
+                       app.ActiveWorkbook.Worksheets("V(MSFT)").Range("A2").Value = "Last Trade"
+                       Dim seen As String = Nothing
+                       RunManager(Dialog(Sub(f) seen = VerticalChecks(f)))
+                       Assert.Equal("101" & New String("0"c, 17), seen)
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SourceSwitchReloadsTheFieldGridAndStartWaitsForTheApiKey()
         OnUiThread(Sub()
                        FreshStart()

@@ -403,6 +403,18 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("11111")>  _
+        Public Property CheckedAVBatchVertical() As String
+            Get
+                Return CType(Me("CheckedAVBatchVertical"),String)
+            End Get
+            Set
+                Me("CheckedAVBatchVertical") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("True")>  _
         Public Property CheckBoxAutomatically() As Boolean
             Get

@@ -202,7 +202,7 @@ Namespace Api.Data
                         ElseIf data.Text.Contains(MyLiterals.vsPE) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_PE = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vslastTradedPrice) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.vnYieldCell), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsYield) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.vnYieldCell), HtmlNodeCollection).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.vnYieldCell)(0), HtmlElement)
                             m_Yield = MyBase.GetValue(node)
                         End If

@@ -82,7 +82,7 @@ Public Class SnapShotMutalFund
                     _PrevClose = GetNumberValue(eleTd)
                 ElseIf (name.Text.Contains("Yield") And CType(node, HtmlParser.HtmlElement).Nodes.FindByName("td").Count > 0) Then
                     Dim eleTd As HtmlParser.HtmlElement = CType(CType(node, HtmlParser.HtmlElement).Nodes.FindByName("td"), HtmlParser.HtmlElementIndexer)(0)
-                    _YtdReturn = GetValue(eleTd)
+                    _Yield = GetValue(eleTd)
                 End If
             End If
         Next
@@ -102,7 +102,7 @@ Public Class SnapShotMutalFund
                     _NetAssets = GetValue(eleTd)
                 ElseIf (name.Text.Contains("YTD Return:") And CType(node, HtmlParser.HtmlElement).Nodes.FindByName("td").Count > 0) Then
                     Dim eleTd As HtmlParser.HtmlElement = CType(CType(node, HtmlParser.HtmlElement).Nodes.FindByName("td"), HtmlParser.HtmlElementIndexer)(0)
-                    _Yield = GetValue(eleTd)
+                    _YtdReturn = GetValue(eleTd)
                 End If
             End If
         Next

@@ -67,14 +67,14 @@ Namespace Api.Data
                 m_Last = ToNumber(GetData(doc, LastTradePriceOnly))
                 m_High = ToNumber(GetData(doc, DaysHigh))
                 m_low = ToNumber(GetData(doc, DaysLow))
-                m_Volume = ToNumber(GetData(doc, Volume))
+                m_Volume = ToNumber(GetData(doc, XmlVolume))
                 m_AvgVolume = ToNumber(GetData(doc, AverageDailyVolume))
                 ' Kept as the raw text from the document, not converted to a number.
                 m_MarketCap = GetData(doc, MarketCapitalization)
 
-                m_Open = ToNumber(GetData(doc, Open))
+                m_Open = ToNumber(GetData(doc, XmlOpen))
 
-                m_PreviousClose = ToNumber(GetData(doc, PreviousClose))
+                m_PreviousClose = ToNumber(GetData(doc, XmlPreviousClose))
                 Change = GetData(doc, "change")
                 ' FromGoogleDate combines the date and time fields, and the result is then
                 ' converted to local time.
@@ -296,6 +296,9 @@ Namespace Api.Data
         Private Const MarketCapitalization As String = "MarketCapitalization"
         Private Const LastTradeDate As String = "LastTradeDate"
         Private Const LastTradeTime As String = "LastTradeTime"
+        Private Const XmlVolume As String = "Volume"
+        Private Const XmlOpen As String = "Open"
+        Private Const XmlPreviousClose As String = "PreviousClose"
 
         ' Row labels of the two summary tables.
         Private Const GmPreviousClose As String = "Prev Close:"

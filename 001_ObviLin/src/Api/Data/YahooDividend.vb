@@ -10,7 +10,7 @@ Namespace Api.Data
         Public Sub New(ByRef str As String)
             Dim dividendDate As Date
             Dim parameters() As String = str.Split(","c)
-            If (parameters.Length > 0) Then
+            If (parameters.Length > 1) Then
                 ' A date that fails to parse leaves DividendDate at Date.MinValue, but the amount
                 ' is still read.
                 If Date.TryParse(parameters(0), dividendDate) Then
