@@ -112,7 +112,7 @@ Public Class RTQuotesXLShortForm
             Size = AppSet.ShortFormSize
             ' This fires CheckBoxAddVerticalQuotes_CheckedChanged, which has no FlagLoadItemCheck
             ' guard. The fields grid is not filled yet at this point, and the same two calls run
-            ' again at the end of this method.
+            ' again at the end of this method, the second only without vertical tapes.
             CheckBoxAddVerticalQuotes.Checked = AppSet.CheckBoxAddVerticalQuotes
             CheckBoxLimitNumberOfRowsTo.Checked = AppSet.CheckBoxLimitNumberOfRowsTo
             ' When the limit is unchecked, SaveAppSettings stores 0. Assigning a value below
