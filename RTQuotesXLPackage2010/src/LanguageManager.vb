@@ -9,7 +9,7 @@ Public Module LanguageManager
     ''' thread and of threads started later; Nothing (a dropdown item with no language) keeps the current one.
     ''' Then open forms are told to re-read their texts.
     ''' </summary>
-    Public Sub ChangeInterfaceLangugae(ByVal culture As CultureInfo)
+    Public Sub ChangeInterfaceLanguage(ByVal culture As CultureInfo)
         If culture IsNot Nothing Then
             Thread.CurrentThread.CurrentUICulture = culture
             CultureInfo.DefaultThreadCurrentUICulture = culture

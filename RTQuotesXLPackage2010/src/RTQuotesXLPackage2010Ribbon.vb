@@ -291,7 +291,7 @@ Public Class RTQuotesXLPackage2010Ribbon
 
         ' The interface language is applied at load from the restored selection, before the user
         ' touches the dropdown.
-        LanguageManager.ChangeInterfaceLangugae(cboxLanguageRTQuotesXL.SelectedItem.Tag)
+        LanguageManager.ChangeInterfaceLanguage(cboxLanguageRTQuotesXL.SelectedItem.Tag)
 
         ' The dropdown stays hidden until btnLanguage toggles it.
         cboxLanguageRTQuotesXL.Visible = False
@@ -299,7 +299,7 @@ Public Class RTQuotesXLPackage2010Ribbon
 
     'Выбор языка
     Private Sub cboxLanguage_SelectionChanged(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles cboxLanguageRTQuotesXL.SelectionChanged
-        LanguageManager.ChangeInterfaceLangugae(cboxLanguageRTQuotesXL.SelectedItem.Tag)
+        LanguageManager.ChangeInterfaceLanguage(cboxLanguageRTQuotesXL.SelectedItem.Tag)
 
         My.Settings.LanguageIndex = cboxLanguageRTQuotesXL.SelectedItemIndex
         ' Language is saved as well as the index because every RTQuotesXLManager is built from
