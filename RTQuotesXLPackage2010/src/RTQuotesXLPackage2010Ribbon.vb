@@ -211,9 +211,9 @@ Public Class RTQuotesXLPackage2010Ribbon
     Private Sub Registration_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Registration.Click
         ' Registration uses a local instance and leaves the shared RTQuotes untouched, so a
         ' running process keeps going.
-        Dim rtquotesxllibn = New RTQuotesXLLibrary.RTQuotesXLManager
+        Dim manager = New RTQuotesXLLibrary.RTQuotesXLManager
 
-        With rtquotesxllibn
+        With manager
             ' GroupNameProduct is shared on the manager type, so it is set on the class each time,
             ' and GroupProduct is set on the instance.
             RTQuotesXLLibrary.RTQuotesXLManager.GroupNameProduct = GroupNameProduct
