@@ -96,16 +96,16 @@ Namespace Api.Data
                 For Each i In s.Nodes
                     Dim data As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.th)(0), HtmlElement)
                     If data IsNot Nothing Then
-                        If data.Text.Contains(MyLiterals.vsOpen) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        If data.Text.Contains(MyLiterals.vsOpen) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_Open = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsPrevSettlement) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsPrevSettlement) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_PrevSettlement = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsBit) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsBit) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_Bid = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_Ask = MyBase.GetNumberValue(node)
                         End If
@@ -123,17 +123,17 @@ Namespace Api.Data
                 For Each i In s.Nodes
                     Dim data As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.th)(0), HtmlElement)
                     If data IsNot Nothing Then
-                        If data.Text.Contains(MyLiterals.vsDayRange) And CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass), HtmlNodeCollection).Count > 1 Then
+                        If data.Text.Contains(MyLiterals.vsDayRange) And CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass)(0), HtmlElement)
                             Dim node1 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass)(1), HtmlElement)
                             m_DaysRange = MyBase.GetQuoteRangeValue(node, node1)
-                        ElseIf data.Text.Contains(MyLiterals.vsVol) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsVol) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_Volume = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsOpenInterest) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsOpenInterest) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_OpenInterest = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsExpDate) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsExpDate) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_ExpDate = MyBase.GetQuoteExpDateValue(node)
                         End If

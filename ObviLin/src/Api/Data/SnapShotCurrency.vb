@@ -88,16 +88,16 @@ Namespace Api.Data
                     If data IsNot Nothing Then
                         ' Unlike the ETF table, bid and ask need only one span here and read no
                         ' size.
-                        If data.Text.Contains(MyLiterals.vsBit) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        If data.Text.Contains(MyLiterals.vsBit) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             _Bid = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             _Ask = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsPrevClose) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsPrevClose) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             _PrevClose = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsOpen) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsOpen) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             _Open = MyBase.GetNumberValue(node)
                         End If
@@ -113,11 +113,11 @@ Namespace Api.Data
                     If data IsNot Nothing Then
                         ' The day range needs two vnclass-attributed elements and the 52-week
                         ' range needs two spans. With fewer, the field stays empty.
-                        If data.Text.Contains(MyLiterals.vsDayRange) And CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass), HtmlNodeCollection).Count > 1 Then
+                        If data.Text.Contains(MyLiterals.vsDayRange) And CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass)(0), HtmlElement)
                             Dim node1 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass)(1), HtmlElement)
                             Me._DaysRange = MyBase.GetQuoteRangeValue(node, node1)
-                        ElseIf data.Text.Contains(MyLiterals.vs52WeekRange) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 1 Then
+                        ElseIf data.Text.Contains(MyLiterals.vs52WeekRange) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             Dim node1 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(1), HtmlElement)
                             Me._FivtyTwoWeekRange = MyBase.GetQuoteRangeValue(node, node1)

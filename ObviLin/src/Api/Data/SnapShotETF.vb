@@ -140,31 +140,31 @@ Namespace Api.Data
                         ' reordering the branches changes the result. If several rows match one
                         ' key, the last row wins. Using And rather than AndAlso means the count is
                         ' evaluated even for rows that do not match.
-                        If data.Text.Contains(MyLiterals.vsPrevClose) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        If data.Text.Contains(MyLiterals.vsPrevClose) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_PreviousClose = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsOpen) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsOpen) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_Open = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsBit) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 1 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsBit) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             Dim node2 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(1), HtmlElement)
                             m_Bid = MyBase.GetNumberValue(node)
                             m_BidSize = MyBase.GetNumberValue(node2)
-                        ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 1 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             Dim node2 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(1), HtmlElement)
                             m_Ask = MyBase.GetNumberValue(node)
                             m_AskSize = MyBase.GetNumberValue(node2)
-                        ElseIf data.Text.Contains(MyLiterals.vsNav) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsNav) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_Nav = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsNetAss) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsNetAss) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             ' Net assets and YTD return keep the page text through GetValue
                             ' instead of being parsed as numbers.
                             m_NetAssets = MyBase.GetValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsYtdReturn) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsYtdReturn) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_YTDReturn = MyBase.GetValue(node)
                         End If
@@ -185,24 +185,24 @@ Namespace Api.Data
                         ' The day range comes from the first two elements that carry the vnclass
                         ' attribute, passed to GetQuoteRangeValue in that order. The 52-week range
                         ' uses the first two spans instead.
-                        If data.Text.Contains(MyLiterals.vsDayRange) And CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass), HtmlNodeCollection).Count > 1 Then
+                        If data.Text.Contains(MyLiterals.vsDayRange) And CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass)(0), HtmlElement)
                             Dim node1 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByAttributeName(MyLiterals.vnclass)(1), HtmlElement)
                             m_DaysRange = MyBase.GetQuoteRangeValue(node, node1)
-                        ElseIf data.Text.Contains(MyLiterals.vs52WeekRange) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 1 Then
+                        ElseIf data.Text.Contains(MyLiterals.vs52WeekRange) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 1 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             Dim node1 As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(1), HtmlElement)
                             m_FivtyTwoWeekRange = MyBase.GetQuoteRangeValue(node, node1)
-                        ElseIf data.Text.Contains(MyLiterals.vsVol) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsVol) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_Volume = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsAvgVol) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsAvgVol) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_AvgVolume = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsPE) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsPE) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_PE = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsYield) And CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.vnYieldCell), HtmlNodeCollection).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsYield) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.vnYieldCell).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.vnYieldCell)(0), HtmlElement)
                             m_Yield = MyBase.GetValue(node)
                         End If

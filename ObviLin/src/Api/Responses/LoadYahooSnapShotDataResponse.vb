@@ -245,8 +245,8 @@ Public Class LoadYahooSnapShotDataResponse
                     ' from that child's own first child.
                     If (String.IsNullOrEmpty(CType(element.FirstChild, HtmlElement).Text)) Then
 
-                        If (CType(CType(element.FirstChild, HtmlElement), HtmlNode).FirstChild IsNot Nothing) Then
-                            tradeTime = Utils.ToSummaryTime(CType(CType(CType(element.FirstChild, HtmlElement), HtmlNode).FirstChild, HtmlElement).Text)
+                        If (CType(element.FirstChild, HtmlElement).FirstChild IsNot Nothing) Then
+                            tradeTime = Utils.ToSummaryTime(CType(CType(element.FirstChild, HtmlElement).FirstChild, HtmlElement).Text)
                         End If
 
                     Else
