@@ -91,10 +91,10 @@ Namespace Api.Data
         ''' and FullName both get the symbol passed in. An empty or Nothing row leaves every field
         ''' at its default.
         ''' </summary>
-        Friend Sub Parse(ByRef str As String, ByRef _name As String)
+        Friend Sub Parse(ByRef str As String, ByRef symbol As String)
             If Not String.IsNullOrEmpty(str) Then
-                Me.Name = _name
-                Me.FullName = _name
+                Me.Name = symbol
+                Me.FullName = symbol
 
                 Dim strArray As String() = str.Split(","c)
                 If (strArray.Length > 0) Then
