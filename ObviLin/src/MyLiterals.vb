@@ -11,7 +11,7 @@ Public Class MyLiterals
 
     Public Const vsPrevClose As String = "Prev Close:"
     Public Const vsOpen As String = "Open:"
-    Public Const vsBit As String = "Bid:"
+    Public Const vsBid As String = "Bid:"
     Public Const vsAsk As String = "Ask:"
     Public Const vsDayRange As String = "Day's Range:"
     Public Const vs52WeekRange As String = "52wk Range:"

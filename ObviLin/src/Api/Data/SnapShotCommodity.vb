@@ -102,7 +102,7 @@ Namespace Api.Data
                         ElseIf data.Text.Contains(MyLiterals.vsPrevSettlement) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_PrevSettlement = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsBit) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsBid) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             m_Bid = MyBase.GetNumberValue(node)
                         ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then

@@ -88,7 +88,7 @@ Namespace Api.Data
                     If data IsNot Nothing Then
                         ' Unlike the ETF table, bid and ask need only one span here and read no
                         ' size.
-                        If data.Text.Contains(MyLiterals.vsBit) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
+                        If data.Text.Contains(MyLiterals.vsBid) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True)(0), HtmlElement)
                             _Bid = MyBase.GetNumberValue(node)
                         ElseIf data.Text.Contains(MyLiterals.vsAsk) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.span, True).Count > 0 Then
