@@ -9,8 +9,8 @@ Public Class IxdeliaStrings
     Public Const span As String = "span"
     Public Const [Class] As String = "class"
     Public Const Width As String = "width"
-    Public Const Width_c5 As String = "55%"
-    Public Const Width_c4 As String = "45%"
+    Public Const FirstTableWidth As String = "55%"
+    Public Const SecondTableWidth As String = "45%"
 
     Public Const PgName As String = "PgName"
     Public Const yfi_price As String = "yfi_price"
@@ -30,8 +30,8 @@ Public Class IxdeliaStrings
     ''' An index symbol starts with a caret, written plain or escaped; a currency pair holds "=".
     ''' </summary>
     Public Const Caret As String = "^"
-    Public Const v_Caret As String = "%5E"
-    Public Const v_Eqeq As String = "="
+    Public Const EscapedCaret As String = "%5E"
+    Public Const EqualsSign As String = "="
 
     Public Const MarketAveStatus As String = "<b>"
     Public Const SomeMarketStatus As String = "</b>"

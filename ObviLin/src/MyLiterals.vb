@@ -19,7 +19,7 @@ Public Class MyLiterals
     Public Const vsAvgVol As String = "Avg Vol"
     Public Const vsPE As String = "P/E"
     Public Const vsNav As String = "NAV"
-    Public Const vsNetAss As String = "Net Assets:"
+    Public Const vsNetAssets As String = "Net Assets:"
     Public Const vsYtdReturn As String = "YTD Return"
     Public Const vsYield As String = "Yield"
     Public Const vsPrevSettlement As String = "Prev Settlement:"

@@ -159,7 +159,7 @@ Namespace Api.Data
                         ElseIf data.Text.Contains(MyLiterals.vsNav) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             m_Nav = MyBase.GetNumberValue(node)
-                        ElseIf data.Text.Contains(MyLiterals.vsNetAss) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
+                        ElseIf data.Text.Contains(MyLiterals.vsNetAssets) And CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td).Count > 0 Then
                             Dim node As HtmlElement = CType(CType(i, HtmlElement).Nodes.FindByName(MyLiterals.td)(0), HtmlElement)
                             ' Net assets and YTD return keep the page text through GetValue
                             ' instead of being parsed as numbers.

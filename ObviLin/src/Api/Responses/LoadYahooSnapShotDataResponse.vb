@@ -52,55 +52,55 @@ Public Class LoadYahooSnapShotDataResponse
                 Dim header As String = ParseHeader(current)
                 Dim price As Decimal = ParseLastPrice(current)
                 Dim change As Decimal = ParseChange(current)
-                Dim cpercent As String = ParsePercentChange(current)
+                Dim percentChange As String = ParsePercentChange(current)
                 Dim time As Date = ParseTradeTime(current)
 
 
 
                 ' Both lookups take the first table whose width attribute matches. The same two
                 ' tables go to every snapshot constructor below.
-                Dim c5 As HtmlElement = CType(current.Nodes.FindByName(IxdeliaStrings.Table).FindByAttributeNameValue(IxdeliaStrings.Width, IxdeliaStrings.Width_c5)(0), HtmlElement)
-                Dim c4 As HtmlElement = CType(current.Nodes.FindByName(IxdeliaStrings.Table).FindByAttributeNameValue(IxdeliaStrings.Width, IxdeliaStrings.Width_c4)(0), HtmlElement)
+                Dim firstTable As HtmlElement = CType(current.Nodes.FindByName(IxdeliaStrings.Table).FindByAttributeNameValue(IxdeliaStrings.Width, IxdeliaStrings.FirstTableWidth)(0), HtmlElement)
+                Dim secondTable As HtmlElement = CType(current.Nodes.FindByName(IxdeliaStrings.Table).FindByAttributeNameValue(IxdeliaStrings.Width, IxdeliaStrings.SecondTableWidth)(0), HtmlElement)
 
                 ' Without both tables SnapShotData exists but holds no entry.
-                If ((c5 IsNot Nothing) And (c4 IsNot Nothing)) Then
+                If ((firstTable IsNot Nothing) And (secondTable IsNot Nothing)) Then
 
                     ' Branch order decides the type. A caret symbol means index, whatever the page
                     ' says. Currency is checked only after the commodity, option, ETF and stock
                     ' markers are all absent.
-                    If ((_symbol.Contains(IxdeliaStrings.Caret)) Or (_symbol.Contains(IxdeliaStrings.v_Caret))) Then
-                        Dim index As New SnapShotIndex(header, price, change, cpercent, time, c5, c4)
+                    If ((_symbol.Contains(IxdeliaStrings.Caret)) Or (_symbol.Contains(IxdeliaStrings.EscapedCaret))) Then
+                        Dim index As New SnapShotIndex(header, price, change, percentChange, time, firstTable, secondTable)
 
                         _snapShotData.AddIndex(index)
                         _snapShotData.QuoteType = Enums.QuoteType.Index
 
-                    ElseIf (c5.Html.Contains(IxdeliaStrings.ValueCommodity)) Then
-                        Dim commodity As New SnapShotCommodity(header, price, change, cpercent, time, c5, c4)
+                    ElseIf (firstTable.Html.Contains(IxdeliaStrings.ValueCommodity)) Then
+                        Dim commodity As New SnapShotCommodity(header, price, change, percentChange, time, firstTable, secondTable)
 
                         _snapShotData.AddCommodity(commodity)
                         _snapShotData.QuoteType = Enums.QuoteType.Commodities
 
-                    ElseIf (c5.Html.Contains(IxdeliaStrings.ValueOption)) Then
-                        Dim [Option] As New SnapShotOption(header, price, change, cpercent, time, c5, c4)
+                    ElseIf (firstTable.Html.Contains(IxdeliaStrings.ValueOption)) Then
+                        Dim optionQuote As New SnapShotOption(header, price, change, percentChange, time, firstTable, secondTable)
 
-                        _snapShotData.AddOption([Option])
+                        _snapShotData.AddOption(optionQuote)
                         _snapShotData.QuoteType = Enums.QuoteType.Options
 
-                    ElseIf (c5.Html.Contains(IxdeliaStrings.ValueETF)) Then
-                        Dim etf As New SnapShotETF(header, price, change, cpercent, time, c5, c4)
+                    ElseIf (firstTable.Html.Contains(IxdeliaStrings.ValueETF)) Then
+                        Dim etf As New SnapShotETF(header, price, change, percentChange, time, firstTable, secondTable)
 
                         _snapShotData.AddETF(etf)
                         _snapShotData.QuoteType = Enums.QuoteType.ETF
 
-                    ElseIf (c5.Html.Contains(IxdeliaStrings.ValueStock)) Then
-                        Dim stock As New SnapShotStock(header, price, change, cpercent, time, c5, c4)
+                    ElseIf (firstTable.Html.Contains(IxdeliaStrings.ValueStock)) Then
+                        Dim stock As New SnapShotStock(header, price, change, percentChange, time, firstTable, secondTable)
 
                         _snapShotData.AddStock(stock)
                         _snapShotData.QuoteType = Enums.QuoteType.Stock
 
-                    ElseIf (_symbol.Contains(IxdeliaStrings.v_Eqeq)) Then
+                    ElseIf (_symbol.Contains(IxdeliaStrings.EqualsSign)) Then
 
-                        Dim currency As New SnapShotCurrency(header, price, change, cpercent, time, c5, c4)
+                        Dim currency As New SnapShotCurrency(header, price, change, percentChange, time, firstTable, secondTable)
 
                         _snapShotData.AddCurrency(currency)
                         _snapShotData.QuoteType = Enums.QuoteType.Currency
@@ -109,7 +109,7 @@ Public Class LoadYahooSnapShotDataResponse
 
                         ' Fallback: any page with both tables and no recognized marker is stored
                         ' as a mutual fund.
-                        Dim fund As New SnapShotMutalFund(header, price, change, cpercent, time, c5, c4)
+                        Dim fund As New SnapShotMutalFund(header, price, change, percentChange, time, firstTable, secondTable)
 
                         _snapShotData.AddMutalFund(fund)
                         _snapShotData.QuoteType = Enums.QuoteType.MutalFunds
