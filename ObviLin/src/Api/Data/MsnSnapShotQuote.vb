@@ -6,40 +6,40 @@ Namespace Api.Data
     ''' </summary>
     Public Class MsnSnapShotQuote
         Inherits RealTimeQuote
-        Private intSharesOut As Decimal
+        Private m_SharesOut As Decimal
         Public ReadOnly Property SharesOut() As Decimal
             Get
-                Return intSharesOut
+                Return m_SharesOut
             End Get
         End Property
         ''' <summary>
-        ''' s must not be Nothing. Only a row with exactly 16 cells is read; any other count leaves
+        ''' row must not be Nothing. Only a row with exactly 16 cells is read; any other count leaves
         ''' every property, Name included, at its default. Cells 1 and 2 are never read.
         ''' </summary>
-        Friend Sub CreateQuote(ByRef s As HtmlElement, ByRef symbol As String)
-            Dim t As HtmlNodeCollection = s.Nodes.FindByName(MyLiterals.td)
-            If t.Count = 16 Then
-                Dim temp As HtmlElement = CType(t(0), HtmlElement)
+        Friend Sub CreateQuote(ByRef row As HtmlElement, ByRef symbol As String)
+            Dim cells As HtmlNodeCollection = row.Nodes.FindByName(MyLiterals.td)
+            If cells.Count = 16 Then
+                Dim nameCell As HtmlElement = CType(cells(0), HtmlElement)
                 ' FullName comes from the first child of cell 0. Name is the symbol passed in, not
                 ' page text.
-                If temp IsNot Nothing AndAlso temp.FirstChild IsNot Nothing Then Me.FullName = CreateName(CType(temp.FirstChild, HtmlElement))
+                If nameCell IsNot Nothing AndAlso nameCell.FirstChild IsNot Nothing Then Me.FullName = CreateName(CType(nameCell.FirstChild, HtmlElement))
                 Me.Name = symbol
-                Me.Last = CreatePrice(CType(t(3), HtmlElement))
-                Me.PreviousClose = CreatePrice(CType(t(4), HtmlElement))
-                Me.High = CreatePrice(CType(t(5), HtmlElement))
-                Me.Low = CreatePrice(CType(t(6), HtmlElement))
+                Me.Last = CreatePrice(CType(cells(3), HtmlElement))
+                Me.PreviousClose = CreatePrice(CType(cells(4), HtmlElement))
+                Me.High = CreatePrice(CType(cells(5), HtmlElement))
+                Me.Low = CreatePrice(CType(cells(6), HtmlElement))
                 ' Volume and SharesOut go through CreatePrice, so they are parsed by
                 ' Utils.ToNumber like the prices.
-                Me.Volume = CreatePrice(CType(t(7), HtmlElement))
-                Me.Change = CreateChange(CType(t(8), HtmlElement))
-                Me.PercentChange = CreateChange(CType(t(9), HtmlElement))
+                Me.Volume = CreatePrice(CType(cells(7), HtmlElement))
+                Me.Change = CreateChange(CType(cells(8), HtmlElement))
+                Me.PercentChange = CreateChange(CType(cells(9), HtmlElement))
                 ' Cell 11 comes before cell 10. With cell 11 = "20.10" and cell 10 = "35.40", the
                 ' result is "20.10", then the separator, then "35.40".
-                Me.FivtyTwoWeekRange = CreateFivtyTwoWeekRang(CType(t(11), HtmlElement), CType(t(10), HtmlElement))
-                Me.MarketCap = CreateMarketCap(CType(t(12), HtmlElement))
-                Me.Eps = CreatePrice(CType(t(13), HtmlElement))
-                Me.PE = CreatePrice(CType(t(14), HtmlElement))
-                intSharesOut = CreatePrice(CType(t(15), HtmlElement))
+                Me.FivtyTwoWeekRange = CreateFivtyTwoWeekRange(CType(cells(11), HtmlElement), CType(cells(10), HtmlElement))
+                Me.MarketCap = CreateMarketCap(CType(cells(12), HtmlElement))
+                Me.Eps = CreatePrice(CType(cells(13), HtmlElement))
+                Me.PE = CreatePrice(CType(cells(14), HtmlElement))
+                m_SharesOut = CreatePrice(CType(cells(15), HtmlElement))
             End If
         End Sub
         Private Function CreateName(ByRef s As HtmlElement) As String
@@ -69,7 +69,7 @@ Namespace Api.Data
             End If
             Return result
         End Function
-        Private Function CreateFivtyTwoWeekRang(ByRef s As HtmlElement, ByRef e As HtmlElement) As String
+        Private Function CreateFivtyTwoWeekRange(ByRef s As HtmlElement, ByRef e As HtmlElement) As String
             Dim result As String = String.Empty
             ' Both cells are required. If either one is Nothing, the range is empty.
             If s IsNot Nothing And e IsNot Nothing Then
