@@ -10,9 +10,9 @@ Public Class SnapShotIndex
     ''' With this overload IndexValue, Change and TradeTime keep their type defaults and
     ''' PercentChange stays empty. Only FullName and the table rows are filled.
     ''' </summary>
-    Sub New(ByRef cfullName As String, ByRef firtTable As HtmlParser.HtmlElement, ByRef secondTable As HtmlParser.HtmlElement)
+    Sub New(ByRef cfullName As String, ByRef firstTable As HtmlParser.HtmlElement, ByRef secondTable As HtmlParser.HtmlElement)
         Me.FullName = cfullName
-        _initFirstTable(firtTable)
+        _initFirstTable(firstTable)
         _initSecondTable(secondTable)
     End Sub
 
@@ -20,7 +20,7 @@ Public Class SnapShotIndex
             ByRef cIndexValue As Decimal, _
             ByRef cChange As Decimal, _
             ByRef cPercentChange As String, _
-            ByRef cTradeTime As DateTime, ByRef firtTable As HtmlParser.HtmlElement, ByRef secondTable As HtmlParser.HtmlElement)
+            ByRef cTradeTime As DateTime, ByRef firstTable As HtmlParser.HtmlElement, ByRef secondTable As HtmlParser.HtmlElement)
         Me.FullName = cfullName
         _IndexValue = cIndexValue
         Me.Change = cChange
@@ -28,7 +28,7 @@ Public Class SnapShotIndex
         ' "N/A" becomes empty, and " B" and " M" are stripped.
         Me.PercentChange = getValue(cPercentChange)
         Me.TradeTime = cTradeTime
-        _initFirstTable(firtTable)
+        _initFirstTable(firstTable)
         _initSecondTable(secondTable)
     End Sub
 

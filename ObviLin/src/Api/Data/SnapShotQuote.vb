@@ -67,7 +67,7 @@ Public Class SnapShotQuote
     Protected Function GetValue(ByRef element As HtmlParser.HtmlElement) As String
         If (Not element Is Nothing) Then
             If (Not element.Text.Contains("N/A")) Then
-                Return removeNChar(element.Text)
+                Return RemoveUnitSuffixes(element.Text)
             End If
             Return String.Empty
         End If
@@ -79,7 +79,7 @@ Public Class SnapShotQuote
     ''' </summary>
     Protected Function GetValue(ByRef element As String) As String
         If (Not element.Contains("N/A")) Then
-            Return removeNChar(element)
+            Return RemoveUnitSuffixes(element)
         End If
         Return String.Empty
     End Function
@@ -88,7 +88,7 @@ Public Class SnapShotQuote
     ''' Every " B" and " M" in the text is removed, so "4.56 M" becomes "4.56". Because s is ByRef,
     ''' the result is also written back through GetValue(String) to the caller's variable.
     ''' </summary>
-    Private Function removeNChar(ByRef s As String) As String
+    Private Function RemoveUnitSuffixes(ByRef s As String) As String
         If (s.Contains(" B")) Then
             s = s.Replace(" B", String.Empty)
         End If

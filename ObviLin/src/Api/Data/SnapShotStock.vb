@@ -38,8 +38,8 @@ Namespace Api.Data
         ''' </summary>
         Public Sub New(ByRef symbolFullName As String, ByRef firstTable As HtmlElement, ByRef secondTable As HtmlElement)
             FullName = symbolFullName
-            ParseTabelInfo(firstTable)
-            ParseTabelInfo2(secondTable)
+            ParseFirstTable(firstTable)
+            ParseSecondTable(secondTable)
         End Sub
 
         ''' <summary>
@@ -52,8 +52,8 @@ Namespace Api.Data
             Change = cChange
             PercentChange = GetValue(cPercentChange)
             TradeTime = cTradeTime
-            ParseTabelInfo(firstTable)
-            ParseTabelInfo2(secondTable)
+            ParseFirstTable(firstTable)
+            ParseSecondTable(secondTable)
         End Sub
 
         Public Sub New(ByRef doc As System.Xml.Linq.XDocument)
@@ -91,7 +91,7 @@ Namespace Api.Data
         ''' contains a label. The first matching ElseIf wins, so the order matters when one label
         ''' contains another.
         ''' </summary>
-        Private Sub ParseTabelInfo(ByRef s As HtmlElement)
+        Private Sub ParseFirstTable(ByRef s As HtmlElement)
             If s Is Nothing Then Exit Sub
 
             For Each element As HtmlNode In s.Nodes
@@ -131,9 +131,9 @@ Namespace Api.Data
 
         ''' <summary>
         ''' Walks the rows of the second table using the same first-cell label matching as
-        ''' ParseTabelInfo. The first matching label wins.
+        ''' ParseFirstTable. The first matching label wins.
         ''' </summary>
-        Private Sub ParseTabelInfo2(ByRef s As HtmlElement)
+        Private Sub ParseSecondTable(ByRef s As HtmlElement)
             If s Is Nothing Then Exit Sub
 
             For Each element As HtmlNode In s.Nodes
