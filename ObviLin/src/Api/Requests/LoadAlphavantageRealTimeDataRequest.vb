@@ -8,12 +8,12 @@ Namespace Api.Requests
     Public Class LoadAlphavantageRealTimeDataRequest
         Inherits IxdeliaRequest
         ReadOnly _symbol As String
-        ReadOnly _apiKEy As String
+        ReadOnly _apiKey As String
         ReadOnly _interval As AlphavantageRealTimeData.Intervals
 
         Sub New(ByRef manager As Manager, apiKey As String, symbol As String, interval As AlphavantageRealTimeData.Intervals)
             MyBase.New(manager)
-            _apiKEy = apiKey
+            _apiKey = apiKey
             _symbol = symbol
             _interval = interval
         End Sub
@@ -25,7 +25,7 @@ Namespace Api.Requests
         ''' </summary>
         Public Overrides Function GetRequestUrl() As String
             Dim sb As New System.Text.StringBuilder()
-            sb.Append(AlphavantageServer).AppendFormat("/query?function=TIME_SERIES_INTRADAY&symbol={0}&interval={1}&datatype=csv&apikey={2}", _symbol, GetInterval(), _apiKEy)
+            sb.Append(AlphavantageServer).AppendFormat("/query?function=TIME_SERIES_INTRADAY&symbol={0}&interval={1}&datatype=csv&apikey={2}", _symbol, GetInterval(), _apiKey)
             Return sb.ToString()
         End Function
 
