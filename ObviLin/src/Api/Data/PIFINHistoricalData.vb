@@ -42,9 +42,8 @@ Namespace Api.Data
     Public Class PIFINHistoricalParameter
         Inherits YahooHistoricalParameter
         Public Sub New(ByRef str As String)
-            Dim myStri As String = str
             ' str must not be Nothing, because Split on it throws.
-            Dim data As String() = myStri.Split(vbTab)
+            Dim data As String() = str.Split(vbTab)
             If data.Length = 0 Then Return
             Dim d As Date
             ' Date.TryParse uses the current culture. An unparseable first column leaves QuoteDate

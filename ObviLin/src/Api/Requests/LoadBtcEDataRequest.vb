@@ -43,8 +43,7 @@ Namespace Api.Requests
             Dim tsym As String = _pair.Split("_"c).ToList()(1)
 
             sb.Append(CryptoServer).Append("/data/histoday?").Append("fsym=" & fsym.ToUpper()).Append("&tsym=" & tsym.ToUpper()).Append("&limit=60").Append("&aggregate=3").Append("&e=" & _e)
-            Dim dataUrl As String = sb.ToString()
-            Return dataUrl
+            Return sb.ToString()
         End Function
     End Class
 End Namespace
