@@ -14,7 +14,7 @@ Public Class MainLoader
     Public Event OnRequestStart(ByVal request As IxdeliaRequest)
     Public Event OnRequestFinished(ByVal request As IxdeliaRequest)
     Public Event OnRequestTimeOut(ByVal request As IxdeliaRequest)
-    Public Event OnRequestWebExceprion(ByVal exception As WebException, ByVal request As IxdeliaRequest)
+    Public Event OnRequestWebException(ByVal exception As WebException, ByVal request As IxdeliaRequest)
     Public Event OnRealTimeRequestsAborted()
     Public Event OnYahooRealTimeDataLoaded(ByRef list As ArrayList, ByRef requestType As Enums.RealTimeRequestType)
     Public Event OnAlphavantageDataLoaded(ByRef list As ArrayList)
@@ -240,7 +240,7 @@ Public Class MainLoader
 
     ''' <summary>
     ''' Sends the request and parses the answer into request.Response; true when that succeeded.
-    ''' Raises OnRequestStart, and OnRequestTimeOut or OnRequestWebExceprion when it fails; logs
+    ''' Raises OnRequestStart, and OnRequestTimeOut or OnRequestWebException when it fails; logs
     ''' RequestStarted, then RequetFinished or the failure, for each ticker.
     ''' </summary>
     Private Function Execute(ByVal job As LoadJob, ByVal request As IxdeliaRequest, ByVal tickers As IEnumerable(Of String)) As Boolean
@@ -262,7 +262,7 @@ Public Class MainLoader
         Catch ex As WebException
             request.Exception = ex
             WriteLog(tickers, If(ex.Status = WebExceptionStatus.ProtocolError, Enums.LogEvent.ResponseError, Enums.LogEvent.ConnectionError))
-            Raise(job, Sub() RaiseEvent OnRequestWebExceprion(ex, request))
+            Raise(job, Sub() RaiseEvent OnRequestWebException(ex, request))
         Catch ex As Exception
             request.Exception = ex
             WriteLog(tickers, Enums.LogEvent.DataError)

@@ -250,7 +250,7 @@ Partial Public Class DownloaderRealTime
         AddHandler _mainLoader.OnRequestFinished, AddressOf _mainLoader_OnRequestFinnishedEvent
         AddHandler _mainLoader.OnRequestStart, AddressOf _mainLoader_OnRequestStartEvent
         AddHandler _mainLoader.OnRequestTimeOut, AddressOf _mainLoader_OnTimedOutEvent
-        AddHandler _mainLoader.OnRequestWebExceprion, AddressOf _mainLoader_OnWebExceptionEvent
+        AddHandler _mainLoader.OnRequestWebException, AddressOf _mainLoader_OnWebExceptionEvent
         AddHandler _mainLoader.OnRealTimeRequestsAborted, AddressOf _mainloader_OnRealTimeRequestsAborted
         AddHandler _mainLoader.OnYahooRealTimeDataLoaded, AddressOf _mainloader_OnYahooSnapShotDataLoaded
         AddHandler _mainLoader.OnAlphavantageDataLoaded, AddressOf _mainloader_OnAplhavantageDataLoaded
@@ -272,7 +272,7 @@ Partial Public Class DownloaderRealTime
         RemoveHandler _mainLoader.OnRequestFinished, AddressOf _mainLoader_OnRequestFinnishedEvent
         RemoveHandler _mainLoader.OnRequestStart, AddressOf _mainLoader_OnRequestStartEvent
         RemoveHandler _mainLoader.OnRequestTimeOut, AddressOf _mainLoader_OnTimedOutEvent
-        RemoveHandler _mainLoader.OnRequestWebExceprion, AddressOf _mainLoader_OnWebExceptionEvent
+        RemoveHandler _mainLoader.OnRequestWebException, AddressOf _mainLoader_OnWebExceptionEvent
         RemoveHandler _mainLoader.OnRealTimeRequestsAborted, AddressOf _mainloader_OnRealTimeRequestsAborted
         RemoveHandler _mainLoader.OnYahooRealTimeDataLoaded, AddressOf _mainloader_OnYahooSnapShotDataLoaded
         RemoveHandler _mainLoader.OnAlphavantageDataLoaded, AddressOf _mainloader_OnAplhavantageDataLoaded

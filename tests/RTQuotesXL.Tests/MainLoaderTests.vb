@@ -104,13 +104,13 @@ Public Class MainLoaderTests
     End Sub
 
     <Fact>
-    Public Sub ARefusedConnectionRaisesOnRequestWebExceprion()
+    Public Sub ARefusedConnectionRaisesOnRequestWebException()
         SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim loader As New MainLoader()
         Dim failure As Net.WebException = Nothing
         Dim finished As Integer
         AddHandler loader.OnRequestFinished, Sub(r) Interlocked.Increment(finished)
-        AddHandler loader.OnRequestWebExceprion, Sub(ex, r) failure = ex
+        AddHandler loader.OnRequestWebException, Sub(ex, r) failure = ex
         _fixture.Server.Stop()
         Try
             loader.StartLoadAVBatchRealTimeData(Tickers, -1, "demo")
