@@ -13,26 +13,24 @@ Partial Public Class DownloaderRealTime
         Dim item As System.Object = Nothing
         Dim OutputTickerName As String
         Dim j As Integer
-        Dim ColumnsOutput As Integer
+        Dim verticalCount As Integer
         Try
             j = -1
-            ColumnsOutput = VerticalDataCollection.Count
-            For Each item_Enumerator As YahooECNRealTimeData In list
-                If item_Enumerator Is Nothing Then Continue For
-                OutputTickerName = item_Enumerator.TickerName
-                Dim tmp As Hashtable
-                tmp = MasFieldPosition
-                Dim rowcount As Integer = -1
-                If tmp.ContainsKey(OutputTickerName) Then
+            verticalCount = VerticalDataCollection.Count
+            For Each ecnData As YahooECNRealTimeData In list
+                If ecnData Is Nothing Then Continue For
+                OutputTickerName = ecnData.TickerName
+                Dim row As Integer = -1
+                If MasFieldPosition.ContainsKey(OutputTickerName) Then
                     ' The stored position is shifted down by one, so position 0 lands in grid
                     ' row 1 and row 0 is never written here. A ticker with no stored position
                     ' gets no row and is skipped.
-                    rowcount = tmp(OutputTickerName) + 1
+                    row = MasFieldPosition(OutputTickerName) + 1
                 End If
-                If rowcount > -1 Then
+                If row > -1 Then
                     ' A ticker without a quote keeps its previous row values, and its vertical
                     ' block is not refreshed either.
-                    If item_Enumerator.Quote Is Nothing Then Continue For
+                    If ecnData.Quote Is Nothing Then Continue For
                     For j = 0 To MasField.Length - 1
                         Select Case MasField(j)
                             Case rEnums.NaneFields._ticker
@@ -42,47 +40,43 @@ Partial Public Class DownloaderRealTime
                             Case rEnums.NaneFields._quotekdate
                                 Continue For
                             Case rEnums.NaneFields._name
-                                MasView(rowcount, j) = OutputTickerName
+                                MasView(row, j) = OutputTickerName
                             Case rEnums.NaneFields._ask
-                                MasView(rowcount, j) = item_Enumerator.Quote.Ask
+                                MasView(row, j) = ecnData.Quote.Ask
                             Case rEnums.NaneFields._asksize
-                                MasView(rowcount, j) = item_Enumerator.Quote.AskSize
+                                MasView(row, j) = ecnData.Quote.AskSize
                             Case rEnums.NaneFields._bid
-                                MasView(rowcount, j) = item_Enumerator.Quote.Bid
+                                MasView(row, j) = ecnData.Quote.Bid
                             Case rEnums.NaneFields._bidsize
-                                MasView(rowcount, j) = item_Enumerator.Quote.BidSize
+                                MasView(row, j) = ecnData.Quote.BidSize
                             Case rEnums.NaneFields._change
-                                ' If the quote is not a SnapShotQuote, this cast throws. The
-                                ' outer Catch then ends the whole pass, so later tickers in
-                                ' the list keep their old values.
-                                MasView(rowcount, j) = CType(item_Enumerator.Quote, SnapShotQuote).Change
+                                MasView(row, j) = ecnData.Quote.Change
                             Case rEnums.NaneFields._fullname
-                                MasView(rowcount, j) = CType(item_Enumerator.Quote, SnapShotQuote).FullName
+                                MasView(row, j) = ecnData.Quote.FullName
                             Case rEnums.NaneFields._last
-                                MasView(rowcount, j) = item_Enumerator.Quote.Last
+                                MasView(row, j) = ecnData.Quote.Last
                             Case rEnums.NaneFields._percentchange
-                                MasView(rowcount, j) = CType(item_Enumerator.Quote, SnapShotQuote).PercentChange
+                                MasView(row, j) = ecnData.Quote.PercentChange
                             Case rEnums.NaneFields._tradetime
-                                MasView(rowcount, j) = CType(item_Enumerator.Quote, SnapShotQuote).TradeTime
+                                MasView(row, j) = ecnData.Quote.TradeTime
                             Case rEnums.NaneFields._systemtime
-                                ' System time is the date of this ticker's log record with
-                                ' event code 1. It falls back to the current time when there
+                                ' System time is the date of this ticker's request-finished log
+                                ' record. It falls back to the current time when there
                                 ' is no such record.
-                                Dim objLog As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(OutputTickerName, CType(1, LogEvent))
+                                Dim objLog As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(OutputTickerName, LogEvent.RequetFinished)
                                 If objLog IsNot Nothing Then
-                                    MasView(rowcount, j) = objLog.RecordDate
+                                    MasView(row, j) = objLog.RecordDate
                                 Else
-                                    MasView(rowcount, j) = Date.Now
+                                    MasView(row, j) = Date.Now
                                 End If
                             Case Else
                                 Continue For
                         End Select
                     Next
 
-                    ' ColumnsOutput here is the number of vertical blocks, not a column count.
                     ' A zero value skips the per-ticker lookup.
-                    If ColumnsOutput > 0 AndAlso CheckKeyVerticalDataCollection(OutputTickerName) Then
-                        ModifyVerticalMasYahooEcnDataBuffer(item_Enumerator)
+                    If verticalCount > 0 AndAlso CheckKeyVerticalDataCollection(OutputTickerName) Then
+                        ModifyVerticalMasYahooEcnDataBuffer(ecnData)
                     End If
                 End If
             Next
@@ -101,39 +95,39 @@ Partial Public Class DownloaderRealTime
             ' listcolumns must hold at least ColumnsOutput entries. Otherwise indexing throws,
             ' the error is swallowed, and the block keeps its old values. With ColumnsOutput 0
             ' the array is empty.
-            Dim massobj(0 To ColumnsOutput - 1)
-            For j = 0 To massobj.Length - 1
+            Dim outputValues(0 To ColumnsOutput - 1)
+            For j = 0 To outputValues.Length - 1
                 Select Case listcolumns(j)
                     Case rEnums.NaneFields._ticker
                         Continue For
                     Case rEnums.NaneFields._quotekdate
                         Continue For
                     Case rEnums.NaneFields._name
-                        massobj(j) = OutputTickerName
+                        outputValues(j) = OutputTickerName
                     Case rEnums.NaneFields._ask
-                        massobj(j) = item.Quote.Ask
+                        outputValues(j) = item.Quote.Ask
                     Case rEnums.NaneFields._asksize
-                        massobj(j) = item.Quote.AskSize
+                        outputValues(j) = item.Quote.AskSize
                     Case rEnums.NaneFields._bid
-                        massobj(j) = item.Quote.Bid
+                        outputValues(j) = item.Quote.Bid
                     Case rEnums.NaneFields._bidsize
-                        massobj(j) = item.Quote.BidSize
+                        outputValues(j) = item.Quote.BidSize
                     Case rEnums.NaneFields._change
-                        massobj(j) = CType(item.Quote, SnapShotQuote).Change
+                        outputValues(j) = item.Quote.Change
                     Case rEnums.NaneFields._fullname
-                        massobj(j) = CType(item.Quote, SnapShotQuote).FullName
+                        outputValues(j) = item.Quote.FullName
                     Case rEnums.NaneFields._last
-                        massobj(j) = item.Quote.Last
+                        outputValues(j) = item.Quote.Last
                     Case rEnums.NaneFields._percentchange
-                        massobj(j) = CType(item.Quote, SnapShotQuote).PercentChange
+                        outputValues(j) = item.Quote.PercentChange
                     Case rEnums.NaneFields._tradetime
-                        massobj(j) = CType(item.Quote, SnapShotQuote).TradeTime
+                        outputValues(j) = item.Quote.TradeTime
                     Case rEnums.NaneFields._systemtime
-                        Dim objLog As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(OutputTickerName, CType(1, LogEvent))
+                        Dim objLog As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(OutputTickerName, LogEvent.RequetFinished)
                         If objLog IsNot Nothing Then
-                            massobj(j) = objLog.RecordDate
+                            outputValues(j) = objLog.RecordDate
                         Else
-                            massobj(j) = Date.Now
+                            outputValues(j) = Date.Now
                         End If
                     Case Else
                         Continue For
@@ -141,13 +135,13 @@ Partial Public Class DownloaderRealTime
             Next
             ' This is assigned only after every column is filled, so a failure partway leaves
             ' the previous OutputValues in place.
-            VerticalDataCollection(OutputTickerName).OutputValues = massobj
+            VerticalDataCollection(OutputTickerName).OutputValues = outputValues
         Catch Ex As Exception
 
         End Try
     End Sub
 
-    Private Sub InovokeSnapShotDataBuffer(ByRef list As ArrayList)
+    Private Sub InvokeSnapShotDataBuffer(ByRef list As ArrayList)
         Try
             ' Screen updating is switched off first. Every exit below, including the Catch,
             ' switches it back on, and any new exit path must do the same.
@@ -168,8 +162,7 @@ Partial Public Class DownloaderRealTime
                 ' array.
                 If FlagFirst Then
                     MasView = Nothing
-                    Dim Rows As Integer = MasFieldPosition.Count
-                    CreateMasViewANDMasField(Rows)
+                    CreateMasViewANDMasField(MasFieldPosition.Count)
                     FlagFirst = False
                     ModifyMasYahooSnapShotDataBuffer(list)
                 Else

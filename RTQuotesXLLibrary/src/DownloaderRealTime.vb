@@ -289,7 +289,7 @@ Partial Public Class DownloaderRealTime
             ' clears the lock.
             mLock = True
             If requestType = ObviLin.Enums.RealTimeRequestType.Summary Then
-                InovokeSnapShotDataBuffer(list)
+                InvokeSnapShotDataBuffer(list)
             ElseIf requestType = ObviLin.Enums.RealTimeRequestType.ECN Then
                 InvokeEcnDataBuffer(list)
             End If
