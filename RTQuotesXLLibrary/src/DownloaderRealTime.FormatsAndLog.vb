@@ -184,8 +184,8 @@ Partial Public Class DownloaderRealTime
                     iRow += 1
                 End While
                 .Range("A" & iRow & ":C" & iRow).Value = New Object() {recordDate, strRecord, strTickers}
-                For iField As Integer = 0 To NumberFormatLogFilds.Count - 1
-                    .Cells(iRow, iField + 1).NumberFormat = NumberFormatLogFilds(iField)
+                For iField As Integer = 0 To NumberFormatLogFields.Count - 1
+                    .Cells(iRow, iField + 1).NumberFormat = NumberFormatLogFields(iField)
                 Next
             End With
             Return True

@@ -325,7 +325,7 @@ Partial Public Class DownloaderRealTime
                                 ' this gives "A11:C11".
                                 .AddressOutputValue = ReturnAddressOutputVerticallTable(.RowOutput, .ColumnsOutput - 1)
                                 .LimitNumberOfRowsTo = LimitNumberOfRowsTo
-                                .NumberFormatOutputFilds = listNumberFormatColumnExcel
+                                .NumberFormatOutputFields = listNumberFormatColumnExcel
                                 .ListColumnFormatChangeVertical = listColumnChange
 
                                 .NameTicker = NameTicker
@@ -333,11 +333,11 @@ Partial Public Class DownloaderRealTime
                                 If LimitNumberOfRowsTo > 0 Then
                                     ' With limit 50 and three fields, input is "A4:C52" and output
                                     ' is "A3:C52": the same block without its first row.
-                                    .InputAddresRange = ReturnAddressOutputVerticallTable(2, .ColumnsOutput - 1, LimitNumberOfRowsTo - 1)
-                                    .OutputAddresRange = ReturnAddressOutputVerticallTable(1, .ColumnsOutput - 1, LimitNumberOfRowsTo)
+                                    .InputAddressRange = ReturnAddressOutputVerticallTable(2, .ColumnsOutput - 1, LimitNumberOfRowsTo - 1)
+                                    .OutputAddressRange = ReturnAddressOutputVerticallTable(1, .ColumnsOutput - 1, LimitNumberOfRowsTo)
                                 Else
-                                    .InputAddresRange = Nothing
-                                    .OutputAddresRange = Nothing
+                                    .InputAddressRange = Nothing
+                                    .OutputAddressRange = Nothing
                                 End If
                                 ReDim resultSplitParameters(listFields.Count - 1)
                                 For i As Integer = 0 To listFields.Count - 1
@@ -347,15 +347,15 @@ Partial Public Class DownloaderRealTime
                                 Next
                                 ViewTitleToSheetExcel(nameVerticalSheet, resultSplitParameters, addressOutput, NameTicker)
                                 If LimitNumberOfRowsTo > 0 Then
-                                    RunNumberFotmatVerticalSheet(.OutputSheetName, .NumberFormatOutputFilds, .OutputAddresRange, .ListColumnFormatChangeVertical)
+                                    RunNumberFotmatVerticalSheet(.OutputSheetName, .NumberFormatOutputFields, .OutputAddressRange, .ListColumnFormatChangeVertical)
                                     If _flagFormatConditions Then
-                                        RunFormatConditionsVerticalSheet(.OutputSheetName, .OutputAddresRange, .ListColumnsOutput, .LimitNumberOfRowsTo)
+                                        RunFormatConditionsVerticalSheet(.OutputSheetName, .OutputAddressRange, .ListColumnsOutput, .LimitNumberOfRowsTo)
                                     End If
                                 Else
                                     ' Without a row limit, number formats cover a fixed 2000 rows
                                     ' from the current row, and conditional formatting is not
                                     ' applied.
-                                    RunNumberFotmatVerticalSheet(.OutputSheetName, .NumberFormatOutputFilds, ReturnAddressOutputVerticallTable(.RowOutput, .ColumnsOutput - 1, ConstMaxRowNumberFormat), .ListColumnFormatChangeVertical)
+                                    RunNumberFotmatVerticalSheet(.OutputSheetName, .NumberFormatOutputFields, ReturnAddressOutputVerticallTable(.RowOutput, .ColumnsOutput - 1, ConstMaxRowNumberFormat), .ListColumnFormatChangeVertical)
                                 End If
                             End With
                             If Not CheckKeyVerticalDataCollection(NameTicker) Then

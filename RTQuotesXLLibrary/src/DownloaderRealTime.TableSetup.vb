@@ -119,7 +119,7 @@ Partial Public Class DownloaderRealTime
 
 
                     Else
-                        MasValue = MyExcelProperties.MyExcel.Worksheets(s.OutputSheetName).Range(s.InputAddresRange).Value
+                        MasValue = MyExcelProperties.MyExcel.Worksheets(s.OutputSheetName).Range(s.InputAddressRange).Value
 
                         ' Range.Value returns a 1-based array, so this 0-based buffer has one row
                         ' more than the block read. With 3×4 cells read, MasOutput spans (0..3,
@@ -146,7 +146,7 @@ Partial Public Class DownloaderRealTime
                             End If
                             indexField = indexField + 1
                         Next
-                        If OutputRangeToSheetExcel(s.OutputSheetName, MasOutput, s.OutputAddresRange) = False Then
+                        If OutputRangeToSheetExcel(s.OutputSheetName, MasOutput, s.OutputAddressRange) = False Then
                             System.Windows.Forms.Application.DoEvents()
                             Exit Sub
                         End If

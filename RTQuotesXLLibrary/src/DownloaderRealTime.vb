@@ -18,7 +18,7 @@ Partial Public Class DownloaderRealTime
     ''' Filled in New with a date-time format first, then two General entries. The order of entries
     ''' is the order in which they are applied.
     ''' </summary>
-    Private NumberFormatLogFilds As List(Of String) = New List(Of String)()
+    Private NumberFormatLogFields As List(Of String) = New List(Of String)()
 
     ''' <summary>
     ''' Maps a ticker to its position. The MasView row for a ticker is that position plus one, so
@@ -247,18 +247,18 @@ Partial Public Class DownloaderRealTime
         _mainLoader = New ObviLin.MainLoader()
         ' Each AddHandler here has a matching RemoveHandler in mainLoader_RemoveHandler. The two
         ' lists must be kept in step.
-        AddHandler _mainLoader.OnRequestFinished, AddressOf _mainLoader_OnRequestFinnishedEvent
+        AddHandler _mainLoader.OnRequestFinished, AddressOf _mainLoader_OnRequestFinishedEvent
         AddHandler _mainLoader.OnRequestStart, AddressOf _mainLoader_OnRequestStartEvent
         AddHandler _mainLoader.OnRequestTimeOut, AddressOf _mainLoader_OnTimedOutEvent
         AddHandler _mainLoader.OnRequestWebException, AddressOf _mainLoader_OnWebExceptionEvent
         AddHandler _mainLoader.OnRealTimeRequestsAborted, AddressOf _mainloader_OnRealTimeRequestsAborted
         AddHandler _mainLoader.OnYahooRealTimeDataLoaded, AddressOf _mainloader_OnYahooSnapShotDataLoaded
-        AddHandler _mainLoader.OnAlphavantageDataLoaded, AddressOf _mainloader_OnAplhavantageDataLoaded
+        AddHandler _mainLoader.OnAlphavantageDataLoaded, AddressOf _mainloader_OnAlphavantageDataLoaded
         ' Cleared first so the list always holds exactly these three formats.
-        NumberFormatLogFilds.Clear()
-        NumberFormatLogFilds.Add("[$-409]dd-MMM-yyyy h:mm:ss;@")
-        NumberFormatLogFilds.Add("General")
-        NumberFormatLogFilds.Add("General")
+        NumberFormatLogFields.Clear()
+        NumberFormatLogFields.Add("[$-409]dd-MMM-yyyy h:mm:ss;@")
+        NumberFormatLogFields.Add("General")
+        NumberFormatLogFields.Add("General")
         FlagFirstViewData = False
         mLock = False
     End Sub
@@ -269,13 +269,13 @@ Partial Public Class DownloaderRealTime
     ''' instance.
     ''' </summary>
     Public Sub mainLoader_RemoveHandler()
-        RemoveHandler _mainLoader.OnRequestFinished, AddressOf _mainLoader_OnRequestFinnishedEvent
+        RemoveHandler _mainLoader.OnRequestFinished, AddressOf _mainLoader_OnRequestFinishedEvent
         RemoveHandler _mainLoader.OnRequestStart, AddressOf _mainLoader_OnRequestStartEvent
         RemoveHandler _mainLoader.OnRequestTimeOut, AddressOf _mainLoader_OnTimedOutEvent
         RemoveHandler _mainLoader.OnRequestWebException, AddressOf _mainLoader_OnWebExceptionEvent
         RemoveHandler _mainLoader.OnRealTimeRequestsAborted, AddressOf _mainloader_OnRealTimeRequestsAborted
         RemoveHandler _mainLoader.OnYahooRealTimeDataLoaded, AddressOf _mainloader_OnYahooSnapShotDataLoaded
-        RemoveHandler _mainLoader.OnAlphavantageDataLoaded, AddressOf _mainloader_OnAplhavantageDataLoaded
+        RemoveHandler _mainLoader.OnAlphavantageDataLoaded, AddressOf _mainloader_OnAlphavantageDataLoaded
     End Sub
 
     Private Sub _mainloader_OnYahooSnapShotDataLoaded(ByRef list As ArrayList, ByRef requestType As ObviLin.Enums.RealTimeRequestType)
@@ -322,7 +322,7 @@ Partial Public Class DownloaderRealTime
         Application.DoEvents()
     End Sub
 
-    Private Sub _mainloader_OnAplhavantageDataLoaded(ByRef list As ArrayList)
+    Private Sub _mainloader_OnAlphavantageDataLoaded(ByRef list As ArrayList)
         Try
             If mLock Then
                 Return
@@ -340,7 +340,7 @@ Partial Public Class DownloaderRealTime
     ''' buffered data held by the loader is used instead. Exceptions from any write end here and are
     ''' not rethrown.
     ''' </summary>
-    Private Sub _mainLoader_OnRequestFinnishedEvent(ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
+    Private Sub _mainLoader_OnRequestFinishedEvent(ByVal request As ObviLin.Api.Requests.IxdeliaRequest)
         Try
             If TypeOf (request) Is LoadYahooRealTimeDataRequest Then
                 Dim resp As LoadYahooRealTimeDataResponse = request.Response
@@ -473,7 +473,7 @@ Partial Public Class DownloaderRealTime
         Try
             Dim i As Integer = -1
             Dim j As Integer
-            Dim Columncounts As Integer = VerticalDataCollection.Count
+            Dim verticalCount As Integer = VerticalDataCollection.Count
             Dim ticker As String
             ' Each buffer item is cast to MsnSnapShotData. An item of another type throws and ends
             ' the walk.
@@ -482,10 +482,8 @@ Partial Public Class DownloaderRealTime
                     For Each quote As MsnSnapShotQuote In data.Stocks
                         If Not quote Is Nothing Then
                             ticker = quote.Name
-                            Dim r = MasFieldPosition
-                            Dim ContainsKey = r.ContainsKey(ticker)
                             Dim c As Integer = -1
-                            If ContainsKey Then c = r(ticker) + 1
+                            If MasFieldPosition.ContainsKey(ticker) Then c = MasFieldPosition(ticker) + 1
                             If c > -1 Then
                                 ' j indexes MasField and the MasView column together, so both must
                                 ' have the same length and order.
@@ -573,7 +571,7 @@ Partial Public Class DownloaderRealTime
                                 ' The vertical count is read once before the loop. A layout
                                 ' registered during the walk is not picked up until the next
                                 ' update.
-                                If Columncounts > 0 Then
+                                If verticalCount > 0 Then
                                     ticker = quote.Name
                                     If CheckKeyVerticalDataCollection(ticker) Then
                                         ModifyVerticalMasMSNMoneyData(quote)
@@ -599,15 +597,13 @@ Partial Public Class DownloaderRealTime
         Try
             Dim i As Integer = -1
             Dim j As Integer
-            Dim Columncounts As Integer = VerticalDataCollection.Count
+            Dim verticalCount As Integer = VerticalDataCollection.Count
             Dim ticker As String
             For Each quote As MsnSnapShotQuote In data.Stocks
                 If Not quote Is Nothing Then
                     ticker = quote.Name
-                    Dim r = MasFieldPosition
-                    Dim ContainsKey = r.ContainsKey(ticker)
                     Dim c As Integer = -1
-                    If ContainsKey Then c = r(ticker) + 1
+                    If MasFieldPosition.ContainsKey(ticker) Then c = MasFieldPosition(ticker) + 1
                     If c > -1 Then
                         For j = LBound(MasField) To UBound(MasField)
                             Select Case MasField(j)
@@ -685,7 +681,7 @@ Partial Public Class DownloaderRealTime
 
                             End Select
                         Next
-                        If Columncounts > 0 Then
+                        If verticalCount > 0 Then
                             ticker = quote.Name
                             If CheckKeyVerticalDataCollection(ticker) Then
                                 ModifyVerticalMasMSNMoneyData(quote)
@@ -814,7 +810,6 @@ Partial Public Class DownloaderRealTime
         If request IsNot Nothing AndAlso request.Response IsNot Nothing Then
             ViewOneRecordLogToSheet(request.Response.Title)
         ElseIf request IsNot Nothing AndAlso request.Exception IsNot Nothing Then
-            Dim e As Exception = request.Exception
             ViewOneRecordLogToSheet(request.Exception.Message)
         End If
     End Sub

@@ -14,11 +14,11 @@ Public Class cVerticall
     Public Property ListColumnsOutput As List(Of rEnums.NaneFields)
     Public Property AddressOutputValue As String
     Public Property LimitNumberOfRowsTo As Integer
-    Public Property NumberFormatOutputFilds As List(Of String)
+    Public Property NumberFormatOutputFields As List(Of String)
     Public Property ListColumnFormatChangeVertical As List(Of Integer)
     ''' <summary>The kept rows without the oldest one, read before a shift.</summary>
-    Public Property InputAddresRange As String
+    Public Property InputAddressRange As String
     ''' <summary>The whole kept block, written back after a shift.</summary>
-    Public Property OutputAddresRange As String
+    Public Property OutputAddressRange As String
 
 End Class
