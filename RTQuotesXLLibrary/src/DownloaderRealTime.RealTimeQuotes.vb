@@ -16,9 +16,9 @@ Partial Public Class DownloaderRealTime
         Try
             Dim logBuffer As ArrayList = _mainLoader.Manager.Log.GetLogQueue()
             Dim realTimeBuffer As YahooRealTimeData = response.RealTimeData
-            Dim tmpStringAddres As String
+            Dim title As String
 
-            tmpStringAddres = textSourceOfData + TitleSourceOfData
+            title = textSourceOfData + TitleSourceOfData
             ' A stop requested before this call skips the log write as well as the data.
             If stopProcessValue Then
                 ExcelScreenUpdating(True)
@@ -27,13 +27,11 @@ Partial Public Class DownloaderRealTime
 
             If Not logBuffer Is Nothing Then ViewLogDataToSheet(logBuffer)
 
-            Dim countColumn As Integer
             ' The arrays are sized once, from the number of entries in MasFieldPosition. Later
             ' responses only overwrite cells.
             If FlagFirst Then
                 MasView = Nothing
-                countColumn = (MasFieldPosition.Count)
-                CreateMasViewANDMasField(countColumn)
+                CreateMasViewANDMasField(MasFieldPosition.Count)
                 FlagFirst = False
                 ModifyMasYahoo15MData(realTimeBuffer)
             Else
@@ -46,7 +44,7 @@ Partial Public Class DownloaderRealTime
                 Exit Sub
             End If
 
-            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, tmpStringAddres)
+            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, title)
 
             ' Per-symbol rows are written only after the main grid.
             If VerticalDataCollection.Count > 0 Then InvokeVerticalData()
@@ -67,9 +65,9 @@ Partial Public Class DownloaderRealTime
         Try
             Dim logBuffer As ArrayList = _mainLoader.Manager.Log.GetLogQueue()
             Dim realTimeBuffer As AVBatchRealTimeData = response.RealTimeData
-            Dim tmpStringAddres As String
+            Dim title As String
 
-            tmpStringAddres = textSourceOfData + TitleSourceOfData
+            title = textSourceOfData + TitleSourceOfData
             If stopProcessValue Then
                 ExcelScreenUpdating(True)
                 Exit Sub
@@ -77,22 +75,20 @@ Partial Public Class DownloaderRealTime
 
             If Not logBuffer Is Nothing Then ViewLogDataToSheet(logBuffer)
 
-            Dim countColumn As Integer
             If FlagFirst Then
                 MasView = Nothing
-                countColumn = (MasFieldPosition.Count)
-                CreateMasViewANDMasField(countColumn)
+                CreateMasViewANDMasField(MasFieldPosition.Count)
                 FlagFirst = False
-                ModifyMasAVBatchMData(realTimeBuffer)
+                ModifyMasAVBatchData(realTimeBuffer)
             Else
-                ModifyMasAVBatchMData(realTimeBuffer)
+                ModifyMasAVBatchData(realTimeBuffer)
             End If
             If stopProcessValue Then
                 ExcelScreenUpdating(True)
                 Exit Sub
             End If
 
-            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, tmpStringAddres)
+            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, title)
 
             If VerticalDataCollection.Count > 0 Then InvokeVerticalData()
 
@@ -112,9 +108,9 @@ Partial Public Class DownloaderRealTime
         Try
             Dim logBuffer As ArrayList = _mainLoader.Manager.Log.GetLogQueue()
             Dim realTimeBuffer As ArrayList = _mainLoader.GetYahooRealTimeList()
-            Dim tmpStringAddres As String
+            Dim title As String
 
-            tmpStringAddres = textSourceOfData + TitleSourceOfData
+            title = textSourceOfData + TitleSourceOfData
             If stopProcessValue Then
                 ExcelScreenUpdating(True)
                 Exit Sub
@@ -122,11 +118,9 @@ Partial Public Class DownloaderRealTime
 
             If Not logBuffer Is Nothing Then ViewLogDataToSheet(logBuffer)
 
-            Dim countColumn As Integer
             If FlagFirst Then
                 MasView = Nothing
-                countColumn = (MasFieldPosition.Count)
-                CreateMasViewANDMasField(countColumn)
+                CreateMasViewANDMasField(MasFieldPosition.Count)
                 FlagFirst = False
                 ModifyMasYahoo15MDataBuffer(realTimeBuffer)
             Else
@@ -137,7 +131,7 @@ Partial Public Class DownloaderRealTime
                 Exit Sub
             End If
 
-            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, tmpStringAddres)
+            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, title)
 
             If VerticalDataCollection.Count > 0 Then InvokeVerticalData()
 
@@ -157,9 +151,9 @@ Partial Public Class DownloaderRealTime
         Try
             Dim logBuffer As ArrayList = _mainLoader.Manager.Log.GetLogQueue()
             Dim realTimeBuffer As ArrayList = _mainLoader.GetAVBatchRealTimeList()
-            Dim tmpStringAddres As String
+            Dim title As String
 
-            tmpStringAddres = textSourceOfData + TitleSourceOfData
+            title = textSourceOfData + TitleSourceOfData
             If stopProcessValue Then
                 ExcelScreenUpdating(True)
                 Exit Sub
@@ -167,11 +161,9 @@ Partial Public Class DownloaderRealTime
 
             If Not logBuffer Is Nothing Then ViewLogDataToSheet(logBuffer)
 
-            Dim countColumn As Integer
             If FlagFirst Then
                 MasView = Nothing
-                countColumn = (MasFieldPosition.Count)
-                CreateMasViewANDMasField(countColumn)
+                CreateMasViewANDMasField(MasFieldPosition.Count)
                 FlagFirst = False
                 ModifyMasAVbatchDataBuffer(realTimeBuffer)
             Else
@@ -182,7 +174,7 @@ Partial Public Class DownloaderRealTime
                 Exit Sub
             End If
 
-            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, tmpStringAddres)
+            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, title)
 
             If VerticalDataCollection.Count > 0 Then InvokeVerticalData()
 
@@ -211,9 +203,9 @@ Partial Public Class DownloaderRealTime
             'works with buffer
             For Each data As YahooRealTimeData In dataBuffer
                 If Not data Is Nothing Then
-                    For Each duo As RealTimeQuote In data.Stocks
-                        If Not duo Is Nothing Then
-                            nameSymbol = duo.Name
+                    For Each quote As RealTimeQuote In data.Stocks
+                        If Not quote Is Nothing Then
+                            nameSymbol = quote.Name
                             With MasFieldPosition
                                 ' Symbols missing from MasFieldPosition get -1 and are ignored. A
                                 ' symbol stored at position 2 goes to row 3.
@@ -224,45 +216,45 @@ Partial Public Class DownloaderRealTime
                                 For cycleCounter = LBound(MasField) To UBound(MasField)
                                     Select Case MasField(cycleCounter)
                                         Case rEnums.NaneFields._name
-                                            MasView(rowNumber, cycleCounter) = duo.Name
+                                            MasView(rowNumber, cycleCounter) = quote.Name
                                         Case rEnums.NaneFields._last
-                                            MasView(rowNumber, cycleCounter) = duo.Last
+                                            MasView(rowNumber, cycleCounter) = quote.Last
                                         Case rEnums.NaneFields._change
-                                            MasView(rowNumber, cycleCounter) = duo.Change
+                                            MasView(rowNumber, cycleCounter) = quote.Change
                                         Case rEnums.NaneFields._percentchange
-                                            MasView(rowNumber, cycleCounter) = duo.PercentChange
+                                            MasView(rowNumber, cycleCounter) = quote.PercentChange
                                         Case rEnums.NaneFields._quotekdate
-                                            MasView(rowNumber, cycleCounter) = duo.QuotekDate
+                                            MasView(rowNumber, cycleCounter) = quote.QuotekDate
                                         Case rEnums.NaneFields._open
-                                            MasView(rowNumber, cycleCounter) = duo.Open
+                                            MasView(rowNumber, cycleCounter) = quote.Open
                                         Case rEnums.NaneFields._high
-                                            MasView(rowNumber, cycleCounter) = duo.High
+                                            MasView(rowNumber, cycleCounter) = quote.High
                                         Case rEnums.NaneFields._low
-                                            MasView(rowNumber, cycleCounter) = duo.Low
+                                            MasView(rowNumber, cycleCounter) = quote.Low
                                         Case rEnums.NaneFields._volume
-                                            MasView(rowNumber, cycleCounter) = duo.Volume
+                                            MasView(rowNumber, cycleCounter) = quote.Volume
                                         Case rEnums.NaneFields._bid
-                                            MasView(rowNumber, cycleCounter) = duo.Bid
+                                            MasView(rowNumber, cycleCounter) = quote.Bid
                                         Case rEnums.NaneFields._ask
-                                            MasView(rowNumber, cycleCounter) = duo.Ask
+                                            MasView(rowNumber, cycleCounter) = quote.Ask
                                         Case rEnums.NaneFields._pe
-                                            MasView(rowNumber, cycleCounter) = duo.PE
+                                            MasView(rowNumber, cycleCounter) = quote.PE
                                         Case rEnums.NaneFields._oneyeartargetprice
-                                            MasView(rowNumber, cycleCounter) = duo.OneYearTargetPrice
+                                            MasView(rowNumber, cycleCounter) = quote.OneYearTargetPrice
                                         Case rEnums.NaneFields._fivtytwoweekrange
-                                            MasView(rowNumber, cycleCounter) = duo.FivtyTwoWeekRange
+                                            MasView(rowNumber, cycleCounter) = quote.FivtyTwoWeekRange
                                         Case rEnums.NaneFields._marketcap
-                                            MasView(rowNumber, cycleCounter) = duo.MarketCap
+                                            MasView(rowNumber, cycleCounter) = quote.MarketCap
                                         Case rEnums.NaneFields._daysrange
-                                            MasView(rowNumber, cycleCounter) = duo.DaysRange
+                                            MasView(rowNumber, cycleCounter) = quote.DaysRange
                                         Case rEnums.NaneFields._eps
-                                            MasView(rowNumber, cycleCounter) = duo.Eps
+                                            MasView(rowNumber, cycleCounter) = quote.Eps
                                         Case rEnums.NaneFields._previousclose
-                                            MasView(rowNumber, cycleCounter) = duo.PreviousClose
+                                            MasView(rowNumber, cycleCounter) = quote.PreviousClose
                                         Case rEnums.NaneFields._fullname
-                                            MasView(rowNumber, cycleCounter) = duo.FullName
+                                            MasView(rowNumber, cycleCounter) = quote.FullName
                                         Case rEnums.NaneFields._exchange
-                                            MasView(rowNumber, cycleCounter) = duo.Exchange
+                                            MasView(rowNumber, cycleCounter) = quote.Exchange
                                         Case rEnums.NaneFields._systemtime
                                             ' Time of processing on this machine, not a time
                                             ' reported by the source.
@@ -271,8 +263,8 @@ Partial Public Class DownloaderRealTime
                                 Next
 
                                 If countVerticalDataCollection > 0 Then
-                                    nameSymbol = duo.Name
-                                    If CheckKeyVerticalDataCollection(nameSymbol) Then ModifyVerticalMasYahoo15MData(duo)
+                                    nameSymbol = quote.Name
+                                    If CheckKeyVerticalDataCollection(nameSymbol) Then ModifyVerticalMasYahoo15MData(quote)
                                 End If
                             End If
                         End If
@@ -297,9 +289,9 @@ Partial Public Class DownloaderRealTime
             'works with buffer
             For Each AVbatchData As AVBatchRealTimeData In dataBuffer
                 If Not AVbatchData Is Nothing Then
-                    For Each duo As AVBatchQuote In AVbatchData.Stocks
-                        If Not duo Is Nothing Then
-                            nameSymbol = duo.Name
+                    For Each quote As AVBatchQuote In AVbatchData.Stocks
+                        If Not quote Is Nothing Then
+                            nameSymbol = quote.Name
                             With MasFieldPosition
                                 rowNumber = If(.ContainsKey(nameSymbol), CInt(.Item(nameSymbol) + 1), -1)
                             End With
@@ -308,21 +300,21 @@ Partial Public Class DownloaderRealTime
                                 For cycleCounter = LBound(MasField) To UBound(MasField)
                                     Select Case MasField(cycleCounter)
                                         Case rEnums.NaneFields._name
-                                            MasView(rowNumber, cycleCounter) = duo.Name
+                                            MasView(rowNumber, cycleCounter) = quote.Name
                                         Case rEnums.NaneFields._price
-                                            MasView(rowNumber, cycleCounter) = duo.Price
+                                            MasView(rowNumber, cycleCounter) = quote.Price
                                         Case rEnums.NaneFields._tradetime
-                                            MasView(rowNumber, cycleCounter) = duo.TimeStamp
+                                            MasView(rowNumber, cycleCounter) = quote.TimeStamp
                                         Case rEnums.NaneFields._volume
-                                            MasView(rowNumber, cycleCounter) = duo.Volume
+                                            MasView(rowNumber, cycleCounter) = quote.Volume
                                         Case rEnums.NaneFields._systemtime
                                             MasView(rowNumber, cycleCounter) = DateTime.Now
                                     End Select
                                 Next
 
                                 If countVerticalDataCollection > 0 Then
-                                    nameSymbol = duo.Name
-                                    If CheckKeyVerticalDataCollection(nameSymbol) Then ModifyVerticalMasAVBatchMData(duo)
+                                    nameSymbol = quote.Name
+                                    If CheckKeyVerticalDataCollection(nameSymbol) Then ModifyVerticalMasAVBatchData(quote)
                                 End If
                             End If
                         End If
@@ -412,7 +404,7 @@ Partial Public Class DownloaderRealTime
     ''' Batch counterpart of ModifyMasYahoo15MData, filling the same five fields as
     ''' ModifyMasAVbatchDataBuffer.
     ''' </summary>
-    Private Function ModifyMasAVBatchMData(ByRef data As AVBatchRealTimeData)
+    Private Function ModifyMasAVBatchData(ByRef data As AVBatchRealTimeData)
         Try
             Dim rowNumber As Integer = -1
             Dim cycleCounter As Integer
@@ -442,7 +434,7 @@ Partial Public Class DownloaderRealTime
                         Next
                         If countVerticalDataCollection > 0 Then
                             nameSymbol = item.Name
-                            If CheckKeyVerticalDataCollection(nameSymbol) Then ModifyVerticalMasAVBatchMData(item)
+                            If CheckKeyVerticalDataCollection(nameSymbol) Then ModifyVerticalMasAVBatchData(item)
                         End If
                     End If
                 End If
@@ -463,7 +455,7 @@ Partial Public Class DownloaderRealTime
             nameSymbol = parameter.Name
             If CheckKeyVerticalDataCollection(nameSymbol) Then
                 countOutputColumn = VerticalDataCollection.Item(nameSymbol).ColumnsOutput
-                Dim queueColumnsOutput As List(Of rEnums.NaneFields) = VerticalDataCollection.Item(nameSymbol).ListColumnsOutput
+                Dim listColumns As List(Of rEnums.NaneFields) = VerticalDataCollection.Item(nameSymbol).ListColumnsOutput
                 Dim cycleCounter As Integer
                 ' A ColumnsOutput of 0 gives an empty array and clears the row. If
                 ' ListColumnsOutput holds fewer entries than ColumnsOutput, the index fails, the
@@ -471,7 +463,7 @@ Partial Public Class DownloaderRealTime
                 Dim tmpOutput(countOutputColumn - 1) As Object
                 Dim field As rEnums.NaneFields
                 For cycleCounter = 0 To countOutputColumn - 1
-                    field = queueColumnsOutput(cycleCounter)
+                    field = listColumns(cycleCounter)
                     Select Case field
                         Case rEnums.NaneFields._name
                             tmpOutput(cycleCounter) = parameter.Name
@@ -535,7 +527,7 @@ Partial Public Class DownloaderRealTime
     ''' Batch counterpart of ModifyVerticalMasYahoo15MData. Only name, price, volume, trade time and
     ''' system time get values; other listed fields stay Nothing in the new row.
     ''' </summary>
-    Private Sub ModifyVerticalMasAVBatchMData(ByRef parameter As AVBatchQuote)
+    Private Sub ModifyVerticalMasAVBatchData(ByRef parameter As AVBatchQuote)
         Try
             Dim nameSymbol As String
             Dim countOutputColumn As Integer
@@ -543,12 +535,12 @@ Partial Public Class DownloaderRealTime
             nameSymbol = parameter.Name
             If CheckKeyVerticalDataCollection(nameSymbol) Then
                 countOutputColumn = VerticalDataCollection.Item(nameSymbol).ColumnsOutput
-                Dim queueColumnsOutput As List(Of rEnums.NaneFields) = VerticalDataCollection.Item(nameSymbol).ListColumnsOutput
+                Dim listColumns As List(Of rEnums.NaneFields) = VerticalDataCollection.Item(nameSymbol).ListColumnsOutput
                 Dim cycleCounter As Integer
                 Dim tmpOutput(countOutputColumn - 1) As Object
                 Dim field As rEnums.NaneFields
                 For cycleCounter = 0 To countOutputColumn - 1
-                    field = queueColumnsOutput(cycleCounter)
+                    field = listColumns(cycleCounter)
                     Select Case field
                         Case rEnums.NaneFields._name
                             tmpOutput(cycleCounter) = parameter.Name
@@ -590,10 +582,10 @@ Partial Public Class DownloaderRealTime
             End If
 
             Dim logBuffer As ArrayList = _mainLoader.Manager.Log.GetLogQueue()
-            Dim tmpStringAddres As String
+            Dim title As String
             ' The title prefix comes from MLString here, not from textSourceOfData as in the other
             ' handlers.
-            tmpStringAddres = MLString.ml_string(50, "Data source: ") + TitleSourceOfData
+            title = MLString.ml_string(50, "Data source: ") + TitleSourceOfData
             If Not logBuffer Is Nothing Then ViewLogDataToSheet(logBuffer)
             ' Leaves after the log flush so log entries are not lost when there is no data; screen
             ' updating must still be restored.
@@ -602,11 +594,9 @@ Partial Public Class DownloaderRealTime
                 Exit Sub
             End If
 
-            Dim countColumn As Integer
             If FlagFirst Then
                 MasView = Nothing
-                countColumn = (MasFieldPosition.Count)
-                CreateMasViewANDMasField(countColumn)
+                CreateMasViewANDMasField(MasFieldPosition.Count)
                 FlagFirst = False
                 ModifyMasYahooEcnDataBuffer(list)
             Else
@@ -617,7 +607,7 @@ Partial Public Class DownloaderRealTime
                 Exit Sub
             End If
 
-            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, tmpStringAddres)
+            ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, title)
 
             If VerticalDataCollection.Count > 0 Then InvokeVerticalData()
 
