@@ -141,11 +141,11 @@ Partial Public Class DownloaderRealTime
                                         ' always filled for a matched ticker.
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             ' With no request-finished record for this ticker, the cell
                                             ' shows the local time of this update instead.
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
@@ -221,12 +221,12 @@ Partial Public Class DownloaderRealTime
                                         Case rEnums.NaneFields._volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
                                             ' This has the same fallback as the stock branch: the
                                             ' log date when a record exists, otherwise the current
                                             ' local time.
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
@@ -313,9 +313,9 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotOption).Volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
@@ -400,9 +400,9 @@ Partial Public Class DownloaderRealTime
                                             'ME(.Volume) As String                       'Colum23
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
@@ -489,9 +489,9 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotCommodity).Volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
@@ -577,9 +577,9 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotETF).Volume
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
@@ -640,9 +640,9 @@ Partial Public Class DownloaderRealTime
                                             MasView(index, i) = CType(mydata.Quote, ObviLin.Api.Data.SnapShotMutalFund).Yield
                                         Case rEnums.NaneFields._systemtime
                                             'Me.str(.) As String                       'Colum23-end
-                                            Dim dd As ObviLin.LogInfo = Me._MainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
-                                            If dd IsNot Nothing Then
-                                                MasView(index, i) = dd.RecordDate
+                                            Dim objLog As ObviLin.LogInfo = Me._mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(TickerName, ObviLin.Enums.LogEvent.RequetFinished)
+                                            If objLog IsNot Nothing Then
+                                                MasView(index, i) = objLog.RecordDate
                                             Else
                                                 MasView(index, i) = Date.Now
                                             End If
