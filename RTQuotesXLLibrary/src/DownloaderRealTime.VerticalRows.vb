@@ -68,10 +68,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._bidsize
 										outputvalues(i) = CType(item.Quote, SnapShotStock).BidSize
 									Case NaneFields._change
-										' Change, FullName, PercentChange and TradeTime are
-										' read through SnapShotQuote in every branch. The
-										' other fields come from the concrete snapshot type.
-										outputvalues(i) = CType(CType(item.Quote, SnapShotStock), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotStock).Change
 
 									Case NaneFields._daysrange
 										outputvalues(i) = CType(item.Quote, SnapShotStock).DaysRange
@@ -82,7 +79,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._fivtytwoweekrange
 										outputvalues(i) = CType(item.Quote, SnapShotStock).FivtyTwoWeekRange
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotStock), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotStock).FullName
 									Case NaneFields._high
 										outputvalues(i) = CType(item.Quote, SnapShotStock).High
 									Case NaneFields._last
@@ -99,11 +96,11 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._pe
 										outputvalues(i) = CType(item.Quote, SnapShotStock).PE
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotStock), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotStock).PercentChange
 									Case NaneFields._previousclose
 										outputvalues(i) = CType(item.Quote, SnapShotStock).PreviousClose
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotStock), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotStock).TradeTime
 
 									Case NaneFields._volume
 										outputvalues(i) = CType(item.Quote, SnapShotStock).Volume
@@ -162,7 +159,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._bid
 										outputvalues(i) = CType(item.Quote, SnapShotCurrency).Bid
 									Case NaneFields._change
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCurrency), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotCurrency).Change
 
 									Case NaneFields._daysrange
 										outputvalues(i) = CType(item.Quote, SnapShotCurrency).DaysRange
@@ -170,7 +167,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._fivtytwoweekrange
 										outputvalues(i) = CType(item.Quote, SnapShotCurrency).FivtyTwoWeekRange
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCurrency), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotCurrency).FullName
 									Case NaneFields._last
 										' For currency pairs the _last column shows LastTrade
 										' and the _previousclose column shows PrevClose.
@@ -180,9 +177,9 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._previousclose
 										outputvalues(i) = CType(item.Quote, SnapShotCurrency).PrevClose
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCurrency), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotCurrency).PercentChange
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCurrency), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotCurrency).TradeTime
 									Case NaneFields._systemtime
 										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
 
@@ -213,7 +210,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._bid
 										outputvalues(i) = CType(item.Quote, SnapShotOption).Bid
 									Case NaneFields._change
-										outputvalues(i) = CType(CType(item.Quote, SnapShotOption), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotOption).Change
 									Case NaneFields._high
 										' For options the _high column is filled with
 										' ContractRange.
@@ -226,7 +223,7 @@ Partial Public Class DownloaderRealTime
 										' ExpireDate and ExpDate respectively.
 										outputvalues(i) = CType(item.Quote, SnapShotOption).ExpireDate
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotOption), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotOption).FullName
 									Case NaneFields._last
 										outputvalues(i) = CType(item.Quote, SnapShotOption).Last
 									Case NaneFields._open
@@ -234,13 +231,13 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._openInterest
 										outputvalues(i) = CType(item.Quote, SnapShotOption).OpenInterest
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotOption), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotOption).PercentChange
 									Case NaneFields._previousclose
 										outputvalues(i) = CType(item.Quote, SnapShotOption).PreviousClose
 									Case NaneFields._strike
 										outputvalues(i) = CType(item.Quote, SnapShotOption).Strike
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotOption), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotOption).TradeTime
 									Case NaneFields._volume
 										outputvalues(i) = CType(item.Quote, SnapShotOption).Volume
 									Case NaneFields._systemtime
@@ -270,7 +267,7 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = key
 
 									Case NaneFields._change
-										outputvalues(i) = CType(CType(item.Quote, SnapShotIndex), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotIndex).Change
 
 									Case NaneFields._daysrange
 										outputvalues(i) = CType(item.Quote, SnapShotIndex).DaysRange
@@ -278,7 +275,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._fivtytwoweekrange
 										outputvalues(i) = CType(item.Quote, SnapShotIndex).FivtyTwoWeekRange
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotIndex), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotIndex).FullName
 									Case NaneFields._indexValue
 										' Index rows have no last price field. Their current
 										' level appears only in the _indexValue column.
@@ -287,11 +284,11 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._open
 										outputvalues(i) = CType(item.Quote, SnapShotIndex).Open
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotIndex), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotIndex).PercentChange
 									Case NaneFields._previousclose
 										outputvalues(i) = CType(item.Quote, SnapShotIndex).PrevClose
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotIndex), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotIndex).TradeTime
 									Case NaneFields._systemtime
 
 										Dim lg As LogInfo = _mainLoader.Manager.Log.GetRecordByTickerNameAndErrorCode(key, LogEvent.RequetFinished)
@@ -324,7 +321,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._bid
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).Bid
 									Case NaneFields._change
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCommodity), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotCommodity).Change
 
 									Case NaneFields._daysrange
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).DaysRange
@@ -335,7 +332,7 @@ Partial Public Class DownloaderRealTime
 
 
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCommodity), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotCommodity).FullName
 									Case NaneFields._last
 										' For commodities the _last column shows LastTrade.
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).LastTrade
@@ -344,13 +341,13 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._openInterest
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).OpenInterest
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCommodity), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotCommodity).PercentChange
 									Case NaneFields._prevSettlement
 										' Only commodities fill _prevSettlement. Their
 										' _previousclose column has no Case and stays Nothing.
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).PrevSettlement
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotCommodity), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotCommodity).TradeTime
 									Case NaneFields._volume
 										outputvalues(i) = CType(item.Quote, SnapShotCommodity).Volume
 									Case NaneFields._systemtime
@@ -391,7 +388,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._bidsize
 										outputvalues(i) = CType(item.Quote, SnapShotETF).BidSize
 									Case NaneFields._change
-										outputvalues(i) = CType(CType(item.Quote, SnapShotETF), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotETF).Change
 
 									Case NaneFields._daysrange
 										outputvalues(i) = CType(item.Quote, SnapShotETF).DaysRange
@@ -399,7 +396,7 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._fivtytwoweekrange
 										outputvalues(i) = CType(item.Quote, SnapShotETF).FivtyTwoWeekRange
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotETF), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotETF).FullName
 									Case NaneFields._last
 										outputvalues(i) = CType(item.Quote, SnapShotETF).Last
 									Case NaneFields._nav
@@ -417,11 +414,11 @@ Partial Public Class DownloaderRealTime
 									Case NaneFields._pe
 										outputvalues(i) = CType(item.Quote, SnapShotETF).PE
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotETF), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotETF).PercentChange
 									Case NaneFields._previousclose
 										outputvalues(i) = CType(item.Quote, SnapShotETF).PreviousClose
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotETF), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotETF).TradeTime
 									Case NaneFields._volume
 										outputvalues(i) = CType(item.Quote, SnapShotETF).Volume
 									Case NaneFields._systemtime
@@ -452,10 +449,10 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = key
 
 									Case NaneFields._change
-										outputvalues(i) = CType(CType(item.Quote, SnapShotMutalFund), SnapShotQuote).Change
+										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).Change
 
 									Case NaneFields._fullname
-										outputvalues(i) = CType(CType(item.Quote, SnapShotMutalFund), SnapShotQuote).FullName
+										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).FullName
 
 									Case NaneFields._netAssets
 										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).NetAssets
@@ -464,13 +461,13 @@ Partial Public Class DownloaderRealTime
 										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).NetAssetValue
 
 									Case NaneFields._percentchange
-										outputvalues(i) = CType(CType(item.Quote, SnapShotMutalFund), SnapShotQuote).PercentChange
+										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).PercentChange
 									Case NaneFields._previousclose
 										' For mutual funds the _previousclose column shows
 										' PrevClose.
 										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).PrevClose
 									Case NaneFields._tradetime
-										outputvalues(i) = CType(CType(item.Quote, SnapShotMutalFund), SnapShotQuote).TradeTime
+										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).TradeTime
 									Case NaneFields._yield
 
 										outputvalues(i) = CType(item.Quote, SnapShotMutalFund).Yield
