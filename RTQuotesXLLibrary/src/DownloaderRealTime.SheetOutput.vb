@@ -257,12 +257,12 @@ Partial Public Class DownloaderRealTime
     '--- Функция определяет формат числового значения при выводе в столбцах
     'Входные параметры:
     '       SheetName           - название листа Excel для вывода
-    '       ArrayNumberFotmat   - список форматов у колонок
+    '       numberFormats   - список форматов у колонок
     '       addressOutputRange  - адрес вывода таблицы
     'Возвращаемое значение:    True, если все прошло успешное 
-    Private Function RunNumberFotmatVerticalSheet(ByRef SheetName As String, ByRef ArrayNumberFotmat As List(Of String), ByRef addressOutputRange As String, ByRef ListColumnFormatChangeVertical As List(Of Integer)) As Boolean
+    Private Function RunNumberFormatVerticalSheet(ByRef SheetName As String, ByRef numberFormats As List(Of String), ByRef addressOutputRange As String, ByRef ListColumnFormatChangeVertical As List(Of Integer)) As Boolean
 
-        RunNumberFotmatVerticalSheet = False
+        RunNumberFormatVerticalSheet = False
 
         Try
             Dim x As Integer = 0
@@ -275,7 +275,7 @@ Partial Public Class DownloaderRealTime
                     ' with the data.
                     numberOfRowsTable = .Range(addressOutputRange).Rows.Count
 
-                    For Each itemFormat As String In ArrayNumberFotmat
+                    For Each itemFormat As String In numberFormats
                         x = x + 1
                         If Len(itemFormat) > 0 Then
                             ' The format list is matched to columns by position, e.g. for table
@@ -316,7 +316,7 @@ Partial Public Class DownloaderRealTime
                 End With
             End With
 
-            RunNumberFotmatVerticalSheet = True
+            RunNumberFormatVerticalSheet = True
 
         Catch ex As COMException
             Select Case ex.ErrorCode

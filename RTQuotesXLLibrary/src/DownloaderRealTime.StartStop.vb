@@ -15,7 +15,7 @@ Partial Public Class DownloaderRealTime
 
     Private Function ModifyAlphavantageDataBuffer(ByRef list As ArrayList) As Object
         Dim name As String
-        Dim iRow, iField, kRow As Integer
+        Dim iRow, iField, verticalCount As Integer
         Dim xField As rEnums.NaneFields
         ' Any exception ends the loop quietly, leaving MasView filled only up to the failing item.
         ' The function returns no value; callers rely only on its effect on MasView and the
@@ -24,7 +24,7 @@ Partial Public Class DownloaderRealTime
             iRow = -1
             ' The count is taken once, before the loop, so history rows are buffered only if the
             ' collection already held entries when this call began.
-            kRow = VerticalDataCollection.Count
+            verticalCount = VerticalDataCollection.Count
             For Each info As AlphavantageRealTimeData In list
                 If info IsNot Nothing Then
                     name = info.Quote.Name
@@ -76,7 +76,7 @@ Partial Public Class DownloaderRealTime
                             End Select
                         Next
                         'Vertical data writing
-                        If kRow > 0 Then
+                        If verticalCount > 0 Then
                             If CheckKeyVerticalDataCollection(name) Then
                                 ModifyVerticalAlphavantageDataBuffer(info)
                             End If
@@ -166,31 +166,31 @@ Partial Public Class DownloaderRealTime
             Dim TitleSourceData = MLString.ml_string(50, "Data source: ") & TitleSourceOfData
             ViewDataToSheetExcel(OutputSheetName, MasView, addressOutput, TitleSourceData)
             Dim interval As AlphavantageRealTimeData.Intervals = AlphavantageRealTimeData.Intervals.none
-            Dim iInterval As Integer = 60
-            ' 1, 5, 15, 30 and 60 select the matching minute interval, and iInterval holds the
+            Dim intervalSeconds As Integer = 60
+            ' 1, 5, 15, 30 and 60 select the matching minute interval, and intervalSeconds holds the
             ' same span in seconds, e.g. 15 gives 900. Any other value, including 0, selects daily
-            ' with iInterval -1.
+            ' with intervalSeconds -1.
             Select Case IntervalUpdate
-                Case "1"
+                Case 1
                     interval = AlphavantageRealTimeData.Intervals.min1
-                    iInterval = 60
-                Case "5"
+                    intervalSeconds = 60
+                Case 5
                     interval = AlphavantageRealTimeData.Intervals.min5
-                    iInterval = 300
-                Case "15"
+                    intervalSeconds = 300
+                Case 15
                     interval = AlphavantageRealTimeData.Intervals.min15
-                    iInterval = 900
-                Case "30"
+                    intervalSeconds = 900
+                Case 30
                     interval = AlphavantageRealTimeData.Intervals.min30
-                    iInterval = 1800
-                Case "60"
+                    intervalSeconds = 1800
+                Case 60
                     interval = AlphavantageRealTimeData.Intervals.min60
-                    iInterval = 3600
+                    intervalSeconds = 3600
                 Case Else
                     interval = AlphavantageRealTimeData.Intervals.none
-                    iInterval = -1
+                    intervalSeconds = -1
             End Select
-            ' Only the two Alphavantage sources use interval, iInterval and the API key. The
+            ' Only the two Alphavantage sources use interval, intervalSeconds and the API key. The
             ' others get IntervalUpdate unchanged, and an unlisted source starts nothing.
             Select Case WebRequest
                 Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
@@ -204,7 +204,7 @@ Partial Public Class DownloaderRealTime
                 Case rEnums.TypeWebRequest.Alphavantage
                     _mainLoader.StartAlphavantageShotData(listTickersString, interval, My.Settings.ApiKey)
                 Case rEnums.TypeWebRequest.AVBatchRealTime
-                    _mainLoader.StartLoadAVBatchRealTimeData(listTickersString, iInterval, My.Settings.ApiKey)
+                    _mainLoader.StartLoadAVBatchRealTimeData(listTickersString, intervalSeconds, My.Settings.ApiKey)
             End Select
         Catch ex As Exception
             RTQuotesXLManager.ExcelScreenUpdating(True)
@@ -229,11 +229,11 @@ Partial Public Class DownloaderRealTime
         Dim result As List(Of String) = Nothing
         Try
             Dim listTickerResult As New List(Of String)
-            Dim xNumParameters As Integer = -1
+            Dim tickerPosition As Integer = -1
 
             Dim NameSheetList As String
-            Dim resultSplitParameters() As String = Nothing
-            Dim resultCVerticallSheet As cVerticall = Nothing
+            Dim columnTitles() As String = Nothing
+            Dim verticalSheet As cVerticall = Nothing
             If TickerArray IsNot Nothing Then
                 RTQuotesXLManager.ExcelScreenUpdating(False)
                 For Each line As String In TickerArray
@@ -241,7 +241,7 @@ Partial Public Class DownloaderRealTime
                     If Not String.IsNullOrEmpty(line) Then
                         'Get ticker name
                         Dim arrayLineTickersAndFields() As String = Split(line, ":")
-                        Dim xRecord As Integer = 0
+                        Dim partIndex As Integer = 0
                         Dim NameTicker As String = Nothing
                         Dim listFields As New List(Of rEnums.NaneFields)
                         Dim listNameColumnExcel As New List(Of String)
@@ -250,7 +250,7 @@ Partial Public Class DownloaderRealTime
                         Dim numberColumnIter As Integer = -1
                         For Each FieldString As String In arrayLineTickersAndFields
                             'Really FieldString is ticker name
-                            If xRecord = 0 Then
+                            If partIndex = 0 Then
                                 If Not String.IsNullOrEmpty(FieldString) Then
                                     NameTicker = FieldString
                                 End If
@@ -258,8 +258,8 @@ Partial Public Class DownloaderRealTime
                                 For Each subfield As String In FieldString.Split(";".ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
                                     Dim field = subfield.Split(vbTab.ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
                                     If field.Count = 3 AndAlso CInt(field(2)) = 1 Then 'Vertical data
-                                        If resultCVerticallSheet Is Nothing Then
-                                            resultCVerticallSheet = New cVerticall
+                                        If verticalSheet Is Nothing Then
+                                            verticalSheet = New cVerticall
                                         End If
                                         ' This index counts history columns only, so
                                         ' listColumnChange holds positions within the history
@@ -275,16 +275,16 @@ Partial Public Class DownloaderRealTime
                                     End If
                                 Next
                             End If
-                            xRecord += 1
+                            partIndex += 1
                         Next
                         ' Every non-empty line advances the position, even one whose ticker is
                         ' already present. A repeated ticker keeps its first position, and its own
                         ' slot stays unused. An empty ticker part leaves NameTicker Nothing, which
                         ' the Hashtable rejects, ending the method.
-                        xNumParameters += 1
+                        tickerPosition += 1
                         'Add hashtable for fast search row in data table method FillTickerArray
                         If Not MasFieldPosition.ContainsKey(NameTicker) Then
-                            MasFieldPosition.Add(Key:=NameTicker, Value:=xNumParameters)
+                            MasFieldPosition.Add(Key:=NameTicker, Value:=tickerPosition)
                         End If
                         listTickerResult.Add(NameTicker)
 
@@ -293,12 +293,12 @@ Partial Public Class DownloaderRealTime
                             '#Sheet name
                             Dim nameVerticalSheet As String = VerticalOutputSheetName & "(" & NameTicker & ")"
                             CreateSheetName(nameVerticalSheet)
-                            With resultCVerticallSheet
+                            With verticalSheet
                                 .OutputSheetName = nameVerticalSheet
                                 .OutputValues = Nothing
                                 '# determining the number of rows output to the beginning
-                                Dim adressGetlastrow As String = RTQuotesXLManager.GotoLastCell(nameVerticalSheet, addressOutput)
-                                Dim iRowOutput = CInt(MyExcelProperties.MyExcel.Worksheets(nameVerticalSheet).Range(adressGetlastrow).row)
+                                Dim lastCellAddress As String = RTQuotesXLManager.GotoLastCell(nameVerticalSheet, addressOutput)
+                                Dim iRowOutput = CInt(MyExcelProperties.MyExcel.Worksheets(nameVerticalSheet).Range(lastCellAddress).row)
                                 ' Rows 1 and 2 are the title, so data occupies rows 3 to
                                 ' iRowOutput. With last row 10 and limit 50 there are 8 data rows,
                                 ' and writing continues at RowOutput 9, which is row 11. Once the
@@ -339,15 +339,15 @@ Partial Public Class DownloaderRealTime
                                     .InputAddressRange = Nothing
                                     .OutputAddressRange = Nothing
                                 End If
-                                ReDim resultSplitParameters(listFields.Count - 1)
+                                ReDim columnTitles(listFields.Count - 1)
                                 For i As Integer = 0 To listFields.Count - 1
                                     If listNameColumnExcel(i) IsNot Nothing Then
-                                        resultSplitParameters(i) = listNameColumnExcel(i).ToString
+                                        columnTitles(i) = listNameColumnExcel(i).ToString
                                     End If
                                 Next
-                                ViewTitleToSheetExcel(nameVerticalSheet, resultSplitParameters, addressOutput, NameTicker)
+                                ViewTitleToSheetExcel(nameVerticalSheet, columnTitles, addressOutput, NameTicker)
                                 If LimitNumberOfRowsTo > 0 Then
-                                    RunNumberFotmatVerticalSheet(.OutputSheetName, .NumberFormatOutputFields, .OutputAddressRange, .ListColumnFormatChangeVertical)
+                                    RunNumberFormatVerticalSheet(.OutputSheetName, .NumberFormatOutputFields, .OutputAddressRange, .ListColumnFormatChangeVertical)
                                     If _flagFormatConditions Then
                                         RunFormatConditionsVerticalSheet(.OutputSheetName, .OutputAddressRange, .ListColumnsOutput, .LimitNumberOfRowsTo)
                                     End If
@@ -355,21 +355,20 @@ Partial Public Class DownloaderRealTime
                                     ' Without a row limit, number formats cover a fixed 2000 rows
                                     ' from the current row, and conditional formatting is not
                                     ' applied.
-                                    RunNumberFotmatVerticalSheet(.OutputSheetName, .NumberFormatOutputFields, ReturnAddressOutputVerticallTable(.RowOutput, .ColumnsOutput - 1, ConstMaxRowNumberFormat), .ListColumnFormatChangeVertical)
+                                    RunNumberFormatVerticalSheet(.OutputSheetName, .NumberFormatOutputFields, ReturnAddressOutputVerticallTable(.RowOutput, .ColumnsOutput - 1, ConstMaxRowNumberFormat), .ListColumnFormatChangeVertical)
                                 End If
                             End With
                             If Not CheckKeyVerticalDataCollection(NameTicker) Then
-                                VerticalDataCollection.Add(resultCVerticallSheet, NameTicker)
+                                VerticalDataCollection.Add(verticalSheet, NameTicker)
                             End If
                             ' Cleared so the next ticker with history fields gets its own
                             ' cVerticall instead of sharing this one.
-                            resultCVerticallSheet = Nothing
+                            verticalSheet = Nothing
                         End If
                         'End Vertical
                     End If
                 Next
 
-                Dim resultSplitDescription() As String = {"Date and Time", MLString.ml_string(52, "Description"), MLString.ml_string(53, "Ticker(s)")}
                 NameSheetList = OutputSheetName
                 CreateSheetName(NameSheetList)
                 OutputSheetName = NameSheetList
@@ -418,7 +417,7 @@ Partial Public Class DownloaderRealTime
             With MyExcelProperties.MyExcel
                 ' Row 1 means A3. Column count is ColumnsOutput + 1, so callers pass the field
                 ' count minus one.
-                Dim NameColumn As String = CType(.Range("A3").Cells(iRow, 1).Address(False, False), String)
+                Dim NameColumn As String = .Range("A3").Cells(iRow, 1).Address(False, False)
                 If iRows = 0 Then
                     result = NameColumn & ":" & .Range(NameColumn).Cells(1, ColumnsOutput + 1).Address(False, False)
                 ElseIf iRows > 0 Then
@@ -438,13 +437,13 @@ Partial Public Class DownloaderRealTime
         Try
             ' Differences of bounds, so a 0..10 by 0..4 array spans 11 rows and 5 columns.
             Dim RowNum As Integer = UBound(MasOutput, 1) - LBound(MasOutput, 1)
-            Dim ColumnMun As Integer = UBound(MasOutput, 2) - LBound(MasOutput, 2)
+            Dim ColumnNum As Integer = UBound(MasOutput, 2) - LBound(MasOutput, 2)
             With MyExcelProperties.MyExcel
                 ' The range always starts in column A, one row below StartAddress. From "A1" with
                 ' the array above, it is "A2:E12". On failure StartAddress is returned unchanged.
                 Dim RowStart As Integer = .Range(StartAddress).Row + 1
-                Dim nameColumn = CType(.Range(addressOutput).Cells(RowStart, 1).Address(False, False), String)
-                result = nameColumn & ":" & .Range(nameColumn).Cells(RowNum + 1, ColumnMun + 1).Address(False, False)
+                Dim nameColumn As String = .Range(addressOutput).Cells(RowStart, 1).Address(False, False)
+                result = nameColumn & ":" & .Range(nameColumn).Cells(RowNum + 1, ColumnNum + 1).Address(False, False)
             End With
         Catch ex As Exception
         End Try
