@@ -8,7 +8,7 @@ Partial Public Class DownloaderRealTime
     ''' Returns no value. Its results are MasView, MasField, ListNumberFormats and
     ''' ListColumnFormatChange. An error shows a message box and can leave them partly filled.
     ''' </summary>
-    Private Function CreateMasViewANDMasField(ByRef ListCount As Integer)
+    Private Function CreateMasViewANDMasField(ByRef rowCount As Integer)
         Try
             Dim iView = -1
             Dim iField = -1
@@ -23,9 +23,9 @@ Partial Public Class DownloaderRealTime
                     End If
                 End If
             Next
-            ' Row 0 holds the column titles and rows 1..ListCount hold the data. iView is the last
+            ' Row 0 holds the column titles and rows 1..rowCount hold the data. iView is the last
             ' selected column index, not the count.
-            ReDim MasView(ListCount, iView)
+            ReDim MasView(rowCount, iView)
             ReDim MasField(iView)
             Dim sNumberFormat As String
             ' With _DecimalPlaceFormat = 2 this gives "# ### ### ##0.00", and with 0 "# ### ### ##0".
@@ -74,12 +74,10 @@ Partial Public Class DownloaderRealTime
                 End If
             Next
             Dim hsPosKey As String
-            Dim entry As DictionaryEntry
             For Each de As DictionaryEntry In MasFieldPosition
 
-                entry = DirectCast(de, DictionaryEntry)
-                RowCounter = entry.Value
-                hsPosKey = entry.Key
+                RowCounter = de.Value
+                hsPosKey = de.Key
                 ' Each position value is a data row index. The +1 skips header row 0, and the key
                 ' goes in column 0.
                 MasView(RowCounter + 1, 0) = hsPosKey
@@ -174,25 +172,24 @@ Partial Public Class DownloaderRealTime
         ' An empty name or any error returns SheetName unchanged.
         CreateSheetName = SheetName
         Try
-            Dim NewSheet As Boolean = False
+            Dim SheetExists As Boolean = False
             Dim WorkSheetName As String = Nothing
             If Len(SheetName) > 0 Then
 
                 With MyExcelProperties.MyExcel.ActiveWorkbook
                     WorkSheetName = SheetName
-                    NewSheet = False
+                    SheetExists = False
                     With .Worksheets
                         For i As Integer = 1 To .Count
                             ' Sheet names compare case-insensitively, as in Excel, so "data" finds
-                            ' "Data" instead of adding a clashing sheet. NewSheet is True when the
-                            ' sheet already exists.
+                            ' "Data" instead of adding a clashing sheet.
                             If StrComp(.Item(i).Name.ToString(), WorkSheetName, CompareMethod.Text) = 0 Then
-                                NewSheet = True
+                                SheetExists = True
                                 Exit For
                             End If
                         Next
 
-                        If NewSheet = True Then
+                        If SheetExists = True Then
                             WorkSheetName = SheetName
                         Else
                             .Add.Name = WorkSheetName
