@@ -13,7 +13,7 @@ Partial Public Class DownloaderRealTime
     ''' write returns False.
     ''' </summary>
     Private Function ViewDataToSheetExcel(ByRef SheetName As String, ByRef MasData(,) As Object, ByRef addressOutput As String, ByRef strTitle As String) As Boolean
-        Dim flexitu = False
+        Dim result = False
         Try
             ' Проверяем команду остановки процесса получения данных
             If stopProcessValue = True Then
@@ -29,9 +29,8 @@ Partial Public Class DownloaderRealTime
             ' These are counts for a zero-based array: MasData(4,2) gives 5 rows by 3 columns.
             Ux = UBound(MasData, 1) + 1
             Uy = UBound(MasData, 2) + 1
-            Dim tmpVnesh As String = addressOutput
-            Dim tmpVnut As String = Nothing
-            Dim tmpstr As String = Nothing
+            Dim dataAddress As String = Nothing
+            Dim dataStart As String = Nothing
             Dim ii As Integer = 1
             Dim jj As Integer = 0
             Dim Col As Integer = 1
@@ -43,29 +42,29 @@ Partial Public Class DownloaderRealTime
             Dim xlContinuous As Long = 1
             Dim xlThin As Long = 2
             Dim xlColorIndexAutomatic As Long = -4105
-            Dim xlColorIndexNone As Long = -4142
+            Dim xlLineStyleNone As Long = -4142
             Dim xlEdgeBottom As Long = 9
             Dim xlEdgeLeft As Long = 7
             Dim xlEdgeRight As Long = 10
             Dim xlEdgeTop As Long = 8
             Dim xlInsideHorizontal As Long = 12
             Dim xlInsideVertical As Long = 11
-            Dim ThisRange As String
+            Dim clearAddress As String
             Dim ExcelApp As Excel.Application = MyExcelProperties.MyExcel
 
             ' The data block starts one row below the title cell: with addressOutput "B3" and a
-            ' 5x3 array, tmpVnut is "B4:D8".
-            tmpstr = ExcelApp.Range(addressOutput).Cells(2, 1).Address(False, False)
-            tmpVnut = tmpstr & ":" & ExcelApp.Range(tmpstr).Cells(Ux, Uy).Address(False, False)
+            ' 5x3 array, dataAddress is "B4:D8".
+            dataStart = ExcelApp.Range(addressOutput).Cells(2, 1).Address(False, False)
+            dataAddress = dataStart & ":" & ExcelApp.Range(dataStart).Cells(Ux, Uy).Address(False, False)
             ' The area cleared is always 10 columns wide whatever Uy is, e.g. "B4:K8".
-            ThisRange = tmpstr & ":" & ExcelApp.Range(tmpstr).Cells(Ux, 10).Address(False, False)
+            clearAddress = dataStart & ":" & ExcelApp.Range(dataStart).Cells(Ux, 10).Address(False, False)
 
             With ExcelApp.Worksheets(SheetName)
                 ' Если первая выдача данных, то очищаем лист
                 If FlagFirstViewData = False Then
                     ' Clearing only on the first write lets later writes overwrite values in place
                     ' and keep the formatting.
-                    .Range(ThisRange).Clear()
+                    .Range(clearAddress).Clear()
                 End If
 
                 ' Проверяем команду остановки процесса получения данных
@@ -76,14 +75,14 @@ Partial Public Class DownloaderRealTime
                 End If
 
                 ' Пишем текст пояснения выдаваемых данных
-                .Range(tmpVnesh).Value = strTitle
+                .Range(addressOutput).Value = strTitle
 
                 ' Рисуем ячейку подсветки получения данных
                 If _IntervalUpdate = 0 Then
                     ' The title cell colour depends on whether _IntervalUpdate is zero.
-                    .Range(tmpVnesh).Interior.Color = ColorTranslator.ToOle(ColorOff)
+                    .Range(addressOutput).Interior.Color = ColorTranslator.ToOle(ColorOff)
                 Else
-                    .Range(tmpVnesh).Interior.Color = ColorTranslator.ToOle(ColorOn)
+                    .Range(addressOutput).Interior.Color = ColorTranslator.ToOle(ColorOn)
                 End If
 
                 ' Проверяем команду остановки процесса получения данных
@@ -94,7 +93,7 @@ Partial Public Class DownloaderRealTime
                 End If
 
                 ' Выдаем массив данных
-                .Range(tmpVnut).Value = MasData
+                .Range(dataAddress).Value = MasData
 
                 ' Если первая выдача данных, то запоминаем диапазон строк и столбцов
                 If FlagFirstViewData = False Then
@@ -108,24 +107,24 @@ Partial Public Class DownloaderRealTime
                 End If
 
                 ' Row 1 of the block is the header row; data rows start at 2.
-                ii = .Range(tmpVnut).Rows.Count    'строки
-                Col = .Range(tmpVnut).Columns.Count    'столбцы
+                ii = .Range(dataAddress).Rows.Count    'строки
+                Col = .Range(dataAddress).Columns.Count    'столбцы
 
                 ' Перебираем форматы для изменения
                 For Each FormatValue In ListNumberFormats
                     jj += 1
                     ' The n-th format in the list goes to the n-th column, over its full height
                     ' including the header.
-                    FormatAddress = .Range(tmpVnut).Cells(jj).Resize(ii).Address(False, False)
+                    FormatAddress = .Range(dataAddress).Cells(jj).Resize(ii).Address(False, False)
                     .Range(FormatAddress).NumberFormat = FormatValue
                 Next
 
                 ' Перебираем список номеров столбцов, в которых при выдаче данных нужно настроить формат
                 If Not ListColumnFormatChange Is Nothing Then
-                    For Each NomCol In ListColumnFormatChange
-                        ' NomCol is zero-based. The range skips the header: NomCol 0 with tmpstr
+                    For Each columnIndex In ListColumnFormatChange
+                        ' columnIndex is zero-based. The range skips the header: columnIndex 0 with dataStart
                         ' "B4" gives "B5:B8".
-                        Dim ColumnRange As String = .Range(tmpstr).Cells(2, NomCol + 1).Address(False, False) & ":" & .Range(tmpstr).Cells(Ux, NomCol + 1).Address(False, False)
+                        Dim ColumnRange As String = .Range(dataStart).Cells(2, columnIndex + 1).Address(False, False) & ":" & .Range(dataStart).Cells(Ux, columnIndex + 1).Address(False, False)
                         With .Range(ColumnRange)
                             .HorizontalAlignment = Excel.Constants.xlRight
                             ' Old conditions are removed so that FormatConditions(1) and (2) refer
@@ -146,7 +145,7 @@ Partial Public Class DownloaderRealTime
                 End If
 
                 ' Форматируем зголовки столбцов в соответствии с типом таблицы
-                TitleAddress = .Range(tmpVnut).Cells(1, 1).Resize(1, Col).Address(False, False)
+                TitleAddress = .Range(dataAddress).Cells(1, 1).Resize(1, Col).Address(False, False)
 
                 Select Case Me.StyleTableExcel
                     Case RTQuotesXLManager.IndexTableStil.IndexTableStillGreen
@@ -176,7 +175,7 @@ Partial Public Class DownloaderRealTime
                     End With
 
                     ' Форматируем таблицу согласно шаблона
-                    With .Range(tmpVnut)
+                    With .Range(dataAddress)
                         With .Borders(xlEdgeLeft)
                             .LineStyle = xlContinuous
                             .Weight = xlThin
@@ -207,8 +206,8 @@ Partial Public Class DownloaderRealTime
                             .ColorIndex = xlColorIndexAutomatic
                         End With
 
-                        ' -4142 is also xlLineStyleNone, so inner horizontal lines are removed.
-                        .Borders(xlInsideHorizontal).LineStyle = xlColorIndexNone
+                        ' Inner horizontal lines are removed.
+                        .Borders(xlInsideHorizontal).LineStyle = xlLineStyleNone
                     End With
 
                     ' Проверяем команду остановки процесса получения данных
@@ -220,7 +219,7 @@ Partial Public Class DownloaderRealTime
 
                     'Раскрашиваем строки согласно шаблона
                     For jj = 2 To ii
-                        RowAddress = .Range(tmpVnut).Cells(jj, 1).resize(1, Col).Address(False, False)
+                        RowAddress = .Range(dataAddress).Cells(jj, 1).resize(1, Col).Address(False, False)
                         With .Range(RowAddress)
                             ' Even rows get fill 2 and odd rows fill 3; row 2 is the first data
                             ' row.
@@ -234,7 +233,7 @@ Partial Public Class DownloaderRealTime
                 End If
             End With
             ExcelApp = Nothing
-            flexitu = True
+            result = True
         Catch ex As COMException
             AddRecordToMasException(ex.Message)
             Select Case ex.ErrorCode
@@ -246,7 +245,7 @@ Partial Public Class DownloaderRealTime
             End Select
             Err.Clear()
         End Try
-        Return flexitu
+        Return result
     End Function
 #End Region
 #End Region
