@@ -33,9 +33,8 @@ Partial Public Class DownloaderRealTime
             ' Counts elements for any lower bound, e.g. MasData(0 To 4) gives 5 header columns.
             numberOfColumns = UBound(MasData) - LBound(MasData) + 1
 
-            Dim addressScope As String = addressOutput 'Диапазон с которым будем работать
-            Dim addressLeft As String = Nothing 'левая граница диапазона
-            Dim addressRight As String = Nothing 'правая граница диапазона
+            Dim headerStart As String = Nothing 'первая ячейка заголовков
+            Dim headerAddress As String = Nothing 'диапазон заголовков
 
             Dim MasParam() As Object 'вспомогательный массив для форматирования
 
@@ -53,8 +52,8 @@ Partial Public Class DownloaderRealTime
             With MyExcelProperties.MyExcel
                 ' Headers go in the row directly under the title cell, e.g. title at "A1" with 5
                 ' columns gives headers in "A2:E2".
-                addressLeft = .Range(addressOutput).Cells(2, 1).Address(False, False)
-                addressRight = addressLeft & ":" & .Range(addressLeft).Cells(1, numberOfColumns).Address(False, False)
+                headerStart = .Range(addressOutput).Cells(2, 1).Address(False, False)
+                headerAddress = headerStart & ":" & .Range(headerStart).Cells(1, numberOfColumns).Address(False, False)
                 With .Worksheets(SheetName)
 
                     If stopProcessValue = True Then
@@ -62,7 +61,7 @@ Partial Public Class DownloaderRealTime
                         Exit Function
                     End If
 
-                    .Range(addressScope).Value = strTitle
+                    .Range(addressOutput).Value = strTitle
 
                     If stopProcessValue = True Then
                         Call RTQuotesXLManager.ExcelScreenUpdating(True) 'включаем обновление экрана
@@ -70,7 +69,7 @@ Partial Public Class DownloaderRealTime
                     End If
 
                     ' A one-dimensional array written to a one-row range fills it left to right.
-                    .Range(addressRight).Value = MasData 'выводим данные
+                    .Range(headerAddress).Value = MasData 'выводим данные
 
                     Select Case StyleTableExcel
                         Case RTQuotesXLManager.IndexTableStil.IndexTableStillGreen
@@ -93,7 +92,7 @@ Partial Public Class DownloaderRealTime
                     ' With no style the title and headers are still written, only colours and
                     ' borders are skipped.
                     If StyleTableExcel <> RTQuotesXLManager.IndexTableStil.IndexTableStillNone Then
-                        With .Range(addressRight)
+                        With .Range(headerAddress)
                             'форматируем заголовки
                             With .Font
                                 .ColorIndex = MasParam(0)
@@ -106,7 +105,7 @@ Partial Public Class DownloaderRealTime
                         End With
 
                         'настраиваем границы выделенного диапазона
-                        With .Range(addressRight)
+                        With .Range(headerAddress)
                             With .Borders(edgeLeft) 'слева
                                 .LineStyle = lineStyleContinuous
                                 .Weight = weightThin
@@ -293,12 +292,12 @@ Partial Public Class DownloaderRealTime
                     Next
 
                     If ListColumnFormatChangeVertical IsNot Nothing Then
-                        For Each row As Integer In ListColumnFormatChangeVertical
+                        For Each column As Integer In ListColumnFormatChangeVertical
                             ' The list holds zero-based column numbers, hence the +1, e.g. 0 means
                             ' the first table column.
-                            Dim addresValue2 As String = .Range(addressOutputRange).Cells(1, row + 1).Address(False, False) & ":" & .Range(addressOutputRange).Cells(numberOfRowsTable, row + 1).Address(False, False)
+                            Dim columnAddress As String = .Range(addressOutputRange).Cells(1, column + 1).Address(False, False) & ":" & .Range(addressOutputRange).Cells(numberOfRowsTable, column + 1).Address(False, False)
 
-                            With .Range(addresValue2)
+                            With .Range(columnAddress)
                                 .HorizontalAlignment = Excel.Constants.xlRight 'выравнивание по праваму краю
                                 ' Old conditions are removed first so indexes 1 and 2 point to the
                                 ' two added here and repeated runs do not pile up rules.
