@@ -108,19 +108,19 @@ Partial Public Class DownloaderRealTime
                 Dim icon2 As IconCriterion = iconSet5.IconCriteria(2)
                 icon2.Type = XlConditionValueTypes.xlConditionValuePercent
                 icon2.Value = 20
-                icon2.Operator = 7
+                icon2.Operator = XlFormatConditionOperator.xlGreaterEqual
                 Dim icon3 As IconCriterion = iconSet5.IconCriteria(3)
                 icon3.Type = XlConditionValueTypes.xlConditionValuePercent
                 icon3.Value = 40
-                icon3.Operator = 7
+                icon3.Operator = XlFormatConditionOperator.xlGreaterEqual
                 Dim icon4 As IconCriterion = iconSet5.IconCriteria(4)
                 icon4.Type = XlConditionValueTypes.xlConditionValuePercent
                 icon4.Value = 60
-                icon4.Operator = 7
+                icon4.Operator = XlFormatConditionOperator.xlGreaterEqual
                 Dim icon5 As IconCriterion = iconSet5.IconCriteria(5)
                 icon5.Type = XlConditionValueTypes.xlConditionValuePercent
                 icon5.Value = 80
-                icon5.Operator = 7
+                icon5.Operator = XlFormatConditionOperator.xlGreaterEqual
 
             End With
         Catch ex As Exception
@@ -236,59 +236,59 @@ Partial Public Class DownloaderRealTime
     Private Sub RunFormatConditionsVerticalSheet(ByRef SheetName As String, ByRef addressOutputRange As String, ByRef ListColumsOutputs As List(Of rEnums.NaneFields), ByRef LimitNumberOfRowsTo As Int32)
 
         Try
-            Dim _count As Int32 = 0
-            Dim _FormatColor As Int32 = 13012579
+            Dim columnOffset As Int32 = 0
+            Dim barColor As Int32 = 13012579
             Dim AddressCellFormatConditions As String = Nothing
 
             With MyExcelProperties.MyExcel.Worksheets(SheetName)
 
                 ' Field Columns to display Actual
                 If Not ListColumsOutputs Is Nothing Then
-                    _count = 0
-                    ' Every field advances _count by one column, formatted or not, so the list
+                    columnOffset = 0
+                    ' Every field advances columnOffset by one column, formatted or not, so the list
                     ' order must match the column order on the sheet. For example, {symbol,
                     ' name, ask} puts ask at offset 2.
-                    For Each _field As rEnums.NaneFields In ListColumsOutputs
-                        Select Case _field
+                    For Each field As rEnums.NaneFields In ListColumsOutputs
+                        Select Case field
                             Case rEnums.NaneFields._ask
                             Case rEnums.NaneFields._bid
                             Case rEnums.NaneFields._last
                             Case rEnums.NaneFields._change
                             Case rEnums.NaneFields._percentchange
                             Case Else
-                                _count += 1
+                                columnOffset += 1
                                 Continue For
                         End Select
 
                         ' Columns are offsets from the top-left cell of addressOutputRange,
                         ' rows 1 to LimitNumberOfRowsTo. For example, with a range at "B2",
                         ' offset 2 and 50 rows, the result is the relative address "D2:D51".
-                        AddressCellFormatConditions = .Range(addressOutputRange).Cells(1, _count + 1).Address(False, False) & ":" & .Range(addressOutputRange).Cells(LimitNumberOfRowsTo, _count + 1).Address(False, False)
+                        AddressCellFormatConditions = .Range(addressOutputRange).Cells(1, columnOffset + 1).Address(False, False) & ":" & .Range(addressOutputRange).Cells(LimitNumberOfRowsTo, columnOffset + 1).Address(False, False)
 
-                        Select Case _field
+                        Select Case field
                             Case rEnums.NaneFields._ask
-                                _FormatColor = 2668287
-                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, _FormatColor)
+                                barColor = 2668287
+                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, barColor)
 
                             Case rEnums.NaneFields._bid
-                                _FormatColor = 8061142
-                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, _FormatColor)
+                                barColor = 8061142
+                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, barColor)
 
                             Case rEnums.NaneFields._last
-                                _FormatColor = 15698432
-                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, _FormatColor)
+                                barColor = 15698432
+                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, barColor)
 
                             ' Change columns get arrow icons instead of data bars.
                             Case rEnums.NaneFields._change, rEnums.NaneFields._percentchange
                                 FormatConditionsIconColorRange(SheetName, AddressCellFormatConditions)
 
                             Case Else
-                                _FormatColor = 8700771
-                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, _FormatColor)
+                                barColor = 8700771
+                                FormatConditionsColorRange(SheetName, AddressCellFormatConditions, barColor)
 
                         End Select
 
-                        _count += 1
+                        columnOffset += 1
                     Next
                 End If
 

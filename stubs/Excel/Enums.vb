@@ -44,6 +44,7 @@ End Enum
 Public Enum XlFormatConditionOperator
     xlGreater = 5
     xlLess = 6
+    xlGreaterEqual = 7
 End Enum
 
 Public Enum XlConditionValueTypes
