@@ -75,7 +75,7 @@ Friend Class DialogDriver
 End Class
 
 ''' <summary>One dedicated UI thread for every test that opens the manager's windows.</summary>
-Friend Module Ui003
+Friend Module Ui
     Friend ReadOnly Property Settings As RTQuotesXLLibrary.My.MySettings
         Get
             Return RTQuotesXLLibrary.My.MySettings.Default
@@ -147,7 +147,7 @@ Friend Module Ui003
     End Function
 End Module
 
-<Collection("RTQuotesXL003")>
+<Collection("RTQuotesXLUi")>
 Public Class ManagerTests
 
     <Fact>

@@ -10,7 +10,7 @@ Imports RegForm = RegistrationForm.RegistrationForm
 ''' dialog, one per tick and only while it is open; another answers Mono's message box with OK and
 ''' keeps its text (two timers, as Mono fires no timer again while its own Tick runs).
 ''' </summary>
-<Collection("RTQuotesXL003")>
+<Collection("RTQuotesXLUi")>
 Public Class RegistrationTests
     Private ReadOnly messages As New List(Of String)
 

@@ -8,7 +8,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 
 ' The add-in's ribbon, made as the host example makes it: the Excel stand-in's Application with one workbook,
 ' ThisAddIn started, the ribbon created through the runtime's factory; clicks raised as Office raises them.
-<Collection("RTQuotesXL003")>
+<Collection("RTQuotesXLUi")>
 Public Class RibbonTests
     Implements IDisposable
 

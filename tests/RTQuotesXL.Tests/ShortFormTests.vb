@@ -4,7 +4,7 @@ Imports RTQuotesXLLibrary
 Imports Xunit
 
 ''' <summary>The manager's dialog (RTQuotesXLShortForm) as RunManager opens it.</summary>
-<Collection("RTQuotesXL003")>
+<Collection("RTQuotesXLUi")>
 Public Class ShortFormTests
 
     Private Shared Function Dialog(ParamArray steps() As Action(Of RTQuotesXLShortForm)) As DialogDriver
