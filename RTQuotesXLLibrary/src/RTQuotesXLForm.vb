@@ -1134,7 +1134,7 @@ Err:
 
                                             Select Case ComboBoxSourceOfData.SelectedIndex
 
-                                                Case 4
+                                                Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
                                                     If ((CountVerticalSheet > 40 And NumericUpDownUpdate.Value < 45) _
                                                         Or (CountVerticalSheet > 30 And NumericUpDownUpdate.Value < 25) _
                                                         Or (CountVerticalSheet > 20 And NumericUpDownUpdate.Value < 5) _
@@ -1142,7 +1142,7 @@ Err:
                                                         AndAlso MsgBox(Text, vbYesNo + vbInformation, "RTQuotesXL") = vbNo Then
                                                         Exit Sub
                                                     End If
-                                                Case 2, 5
+                                                Case rEnums.TypeWebRequest.WebYahooServerOrderBookQuotes, rEnums.TypeWebRequest.WebYahooServerSummaryQuotes
                                                     ' Warns when many symbols have vertical tapes and
                                                     ' the interval is short. Example: 45 such symbols
                                                     ' with a 50-second interval matches 45 > 40 and 50 <

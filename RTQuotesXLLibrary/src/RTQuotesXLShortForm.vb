@@ -226,17 +226,17 @@ Public Class RTQuotesXLShortForm
     Private Sub SaveFieldOutputParameters()
         Dim AppSet As My.MySettings = My.Settings
         Select Case ComboBoxSourceOfData.SelectedIndex
-            Case 4
+            Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedYahoo15M, AppSet.CheckedYahoo15MVertical)
-            Case 5
+            Case rEnums.TypeWebRequest.WebYahooServerSummaryQuotes
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedYahooSummaryQuotes, AppSet.CheckedYahooSummaryQuotesVertical)
-            Case 2
+            Case rEnums.TypeWebRequest.WebYahooServerOrderBookQuotes
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedYahooOrderBookQuotes, AppSet.CheckedYahooOrderBookQuotesVertical)
-            Case 3
+            Case rEnums.TypeWebRequest.WebMSNMoney
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedMSNMoney, AppSet.CheckedMSNMoneyVertical)
-            Case 0
+            Case rEnums.TypeWebRequest.Alphavantage
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedAlphavantage, AppSet.CheckedAlphavantageVertical)
-            Case 1
+            Case rEnums.TypeWebRequest.AVBatchRealTime
                 RTQuotesXLManager.StrCkeckedShortOutputFields(DataGridViewFields, AppSet.CheckedAVBatch, AppSet.CheckedAVBatchVertical)
         End Select
         AppSet = Nothing
@@ -270,17 +270,17 @@ Public Class RTQuotesXLShortForm
         Else
             Dim AppSet As My.MySettings = My.Settings
             Select Case ComboBoxSourceOfData.SelectedIndex
-                Case 4
+                Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayYahoo15M, AppSet.CheckedYahoo15M, AppSet.CheckedYahoo15MVertical)
-                Case 5
+                Case rEnums.TypeWebRequest.WebYahooServerSummaryQuotes
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayYahooSummaryQuotes, AppSet.CheckedYahooSummaryQuotes, AppSet.CheckedYahooSummaryQuotesVertical)
-                Case 2
+                Case rEnums.TypeWebRequest.WebYahooServerOrderBookQuotes
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayYahooOrderBookQuotes, AppSet.CheckedYahooOrderBookQuotes, AppSet.CheckedYahooOrderBookQuotesVertical)
-                Case 3
+                Case rEnums.TypeWebRequest.WebMSNMoney
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayMSNMoneySnapShotData, AppSet.CheckedMSNMoney, AppSet.CheckedMSNMoneyVertical)
-                Case 0
+                Case rEnums.TypeWebRequest.Alphavantage
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAlphavantageSnapShotData, AppSet.CheckedAlphavantage, AppSet.CheckedAlphavantageVertical)
-                Case 1
+                Case rEnums.TypeWebRequest.AVBatchRealTime
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayAVBatchRealTimeData, AppSet.CheckedAVBatch, AppSet.CheckedAVBatchVertical)
             End Select
             AppSet = Nothing
@@ -835,17 +835,17 @@ L0:
 
                                     'Start prebuilding
                                     Select Case ComboBoxSourceOfData.SelectedIndex
-                                        Case 4
+                                        Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
 
-                                        Case 5
+                                        Case rEnums.TypeWebRequest.WebYahooServerSummaryQuotes
 
-                                        Case 2
+                                        Case rEnums.TypeWebRequest.WebYahooServerOrderBookQuotes
 
-                                        Case 3
+                                        Case rEnums.TypeWebRequest.WebMSNMoney
 
-                                        Case 0
+                                        Case rEnums.TypeWebRequest.Alphavantage
 
-                                        Case 1
+                                        Case rEnums.TypeWebRequest.AVBatchRealTime
 
                                     End Select
                                 End If
