@@ -769,7 +769,7 @@ Public Class RTQuotesXLShortForm
             Dim ReturnValue As MsgBoxResult
 
             mMessage = Replace(RTQuotesXLManager.textDublicateTickersInList, "'TEXTREPLICATE'", mTxt, 1, -1, CompareMethod.Binary)
-            ReturnValue = MsgBox(mMessage, MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore, "RTQuotesXL")
+            ReturnValue = MsgBox(mMessage, MsgBoxStyle.Critical + MsgBoxStyle.YesNoCancel, "RTQuotesXL")
 
             If ReturnValue = MsgBoxResult.Yes Then
                 'Delete dublicate
