@@ -1203,9 +1203,9 @@ Err:
         Dim Status As Boolean = CheckBoxTableStyle.Checked
 
         If Not Status Then
-            ' With table style turned off, the style index is fixed at 3 and the style controls
+            ' With table style turned off, the style index is fixed at None and the style controls
             ' are disabled.
-            ComboBoxTableStyle.SelectedIndex = 3
+            ComboBoxTableStyle.SelectedIndex = IndexTableStil.IndexTableStillNone
         End If
         ComboBoxTableStyle.Enabled = Status
         LabelQuotesIndicatorColor.Enabled = Status

@@ -388,10 +388,10 @@ Public Class RTQuotesXLShortForm
 
     Private Sub DeleteColumnsDataGridViewTicker()
         Try
-            ' Every row of the fields grid gets False in cell 2, the vertical-tapes column. The
+            ' Every row of the fields grid gets False in the vertical-tapes column. The
             ' ticker grid is not touched, and exceptions are ignored.
             For Each row As DataGridViewRow In DataGridViewFields.Rows
-                row.Cells.Item(2).Value = False
+                row.Cells.Item(IndexColumnVerticalTapes).Value = False
             Next
         Catch ex As Exception
         End Try
@@ -1192,7 +1192,7 @@ L0:
     Private Sub AddColumnsDataGridViewTicker()
         Try
             For Each row As DataGridViewRow In DataGridViewFields.Rows
-                row.Cells.Item(2).Value = True
+                row.Cells.Item(IndexColumnVerticalTapes).Value = True
             Next
 
 
