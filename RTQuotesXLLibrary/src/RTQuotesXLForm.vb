@@ -1066,8 +1066,7 @@ Public Class RTQuotesXLForm
             For Count = 1 To NumberOfRecords
                 ' Upper-casing before the key lookup makes "aapl" and "AAPL" count as the same
                 ' ticker.
-                Dim Str2 As String = UCase$(.Item(0, Count - 1).Value)
-                ItemSymbol = CStr(Str2)
+                ItemSymbol = UCase$(.Item(0, Count - 1).Value)
 
                 If String.IsNullOrEmpty(ItemSymbol) Or Len(Trim(ItemSymbol)) = 0 Then Continue For
                 

@@ -833,7 +833,6 @@ Public Class RTQuotesXLManager
 
                     myIndexRows += 1
                 Next
-                Dim temp As Integer = .RowCount()
                 ' RowCount - 1 leaves out the new-row placeholder. For example, 3 tickers with
                 ' AllowUserToAddRows give RowCount 4 and "Total: 3".
                 myLabelCount.Text = TextCount & .RowCount - 1
@@ -853,7 +852,6 @@ Public Class RTQuotesXLManager
     Public Shared Function LoadArrayToDataGridViewShort(ByRef myDataGridView As DataGridView, ByRef myArrayList As ArrayList, ByRef myLabelCount As Label, ByRef TypeSourseDate As TypeWebRequest) As Boolean
 
         Try
-            Dim myIndexRows As Integer = 0
             With myDataGridView
                 .Rows.Clear()
                 If myArrayList IsNot Nothing Then
@@ -872,14 +870,12 @@ Public Class RTQuotesXLManager
                                 End If
                                 yy += 1
                             Next
-                            myIndexRows += 1
                         End If
                     Next
                 Else
                     myLabelCount.Text = TextCount & "0"
                 End If
 
-                Dim temp As Integer = .RowCount()
                 myLabelCount.Text = TextCount & .RowCount - 1
             End With
 
@@ -953,7 +949,6 @@ Public Class RTQuotesXLManager
                     myLabelCount.Text = TextCount & "0"
                 End If
 
-                Dim temp As Integer = .RowCount()
                 myLabelCount.Text = TextCount & .RowCount - 1
             End With
 
@@ -2218,7 +2213,6 @@ line1:
     Public Shared Sub WriteLogFile(ByRef strText As String)
         Try
             Dim strPathToFolder As String = "F:\VB.Net.Project\RTQuotesXL\RTQuotes.Log"
-            Dim mySetings = My.Settings
 
             If Not String.IsNullOrEmpty(strText) Then
                 ' Appends each entry followed by a blank line. The hour uses the 12-hour "hh"

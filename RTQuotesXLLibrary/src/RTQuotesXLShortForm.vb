@@ -421,7 +421,6 @@ Public Class RTQuotesXLShortForm
         Dim mData As Object
         Dim a As Integer
         Dim XLine As String
-        Dim CountImport As Integer = 0
 
         ImportFileToDataGrid = 0
         Try
@@ -446,10 +445,9 @@ Public Class RTQuotesXLShortForm
                     CountFillRow = CountFillRow + 1
                 End If
             Next
-            CountImport = CountFillRow
 
             ' A read error is shown and the function returns 0.
-            ImportFileToDataGrid = CountImport
+            ImportFileToDataGrid = CountFillRow
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "RTQuotesXL")
         End Try
