@@ -1134,7 +1134,7 @@ L0:
         If LBound(RTQuotesXLManager.ArrayLinkForWebRequest) <= x And x <= UBound(RTQuotesXLManager.ArrayLinkForWebRequest) Then System.Diagnostics.Process.Start(RTQuotesXLManager.ArrayLinkForWebRequest(x))
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtApiKey.TextChanged
+    Private Sub txtApiKey_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtApiKey.TextChanged
         ' This applies only while no key is saved. The typed key is saved on closing, and only
         ' trimmed then.
         If ComboBoxSourceOfData.SelectedIndex > -1 And (My.Settings.ApiKey = "" Or My.Settings.ApiKey = Nothing) Then
