@@ -633,7 +633,7 @@ Public Class RTQuotesXLManager
             Dim ColorOff As Color = My.Settings.BackColorOff
 
             With MyExcel.Worksheets(My.Settings.OutputSheetName).Range("A1").Interior
-                .Pattern = Excel.Constants.xlBoth
+                .Pattern = Excel.Constants.xlSolid
                 .PatternColorIndex = Excel.Constants.xlAutomatic
                 ' ColorTranslator.ToOle converts the .NET color to the OLE color value that
                 ' Excel's Color property takes.

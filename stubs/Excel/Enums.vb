@@ -1,7 +1,7 @@
 ' Stand-in for Excel's interop assembly: the enumerations and constants the add-in uses, with Excel's values.
 
 Public Enum Constants
-    xlBoth = 1
+    xlSolid = 1
     xlAutomatic = -4105
     xlContext = -5002
     xlRight = -4152
