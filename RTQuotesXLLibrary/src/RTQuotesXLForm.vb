@@ -920,27 +920,27 @@ Public Class RTQuotesXLForm
     Private Function CheckFirstSymbolSheetName(ByRef FieldTextBox As TextBox, ByRef FielfLabel As Label) As Boolean
         CheckFirstSymbolSheetName = False
         Dim PositionX As Integer
-        Dim NumberRimFirstSmbols As String = "1234567890"
-        Dim NumbeerRimSmbols As String = "*\|{};:.,<>?/!@#%^&*+-='""" ' Нельзя вводить в название
+        Dim FirstSymbols As String = "1234567890"
+        Dim NameSymbols As String = "*\|{};:.,<>?/!@#%^&*+-='""" ' Нельзя вводить в название
 
-        Dim Smbols As String = Mid(FieldTextBox.Text, 1, 1)
+        Dim CheckSymbol As String = Mid(FieldTextBox.Text, 1, 1)
 
-        Dim ExitLoop As Boolean = False
+        Dim FlagChracterSymbol As Boolean = False
         ' A sheet name may not start with a digit, and no character from the second set may appear
         ' anywhere. Example: "1Quotes" and "Quotes-V" are both rejected, while "Quotes" passes.
-        If InStr(NumberRimFirstSmbols, Smbols, CompareMethod.Text) > 0 Then
-            ExitLoop = True
+        If InStr(FirstSymbols, CheckSymbol, CompareMethod.Text) > 0 Then
+            FlagChracterSymbol = True
         Else
             For PositionX = 1 To Len(FieldTextBox.Text)
-                Smbols = Mid(FieldTextBox.Text, PositionX, 1)
-                If InStr(NumbeerRimSmbols, Smbols, CompareMethod.Text) > 0 Then
-                    ExitLoop = True
+                CheckSymbol = Mid(FieldTextBox.Text, PositionX, 1)
+                If InStr(NameSymbols, CheckSymbol, CompareMethod.Text) > 0 Then
+                    FlagChracterSymbol = True
                     Exit For
                 End If
             Next
         End If
 
-        If ExitLoop = True Then
+        If FlagChracterSymbol = True Then
             TabDownloader.SelectedIndex = 2
             ErrorProvider.SetError(FieldTextBox, Replace(TextErrorSymbolInName, "TEXTREPLICATE", FielfLabel.Text))
         Else
