@@ -1018,9 +1018,9 @@ Public Class RTQuotesXLForm
                         ' makes a row count once however many of its columns are on. Example:
                         ' three tickers, one with two ticked columns and one with none, give
                         ' CountTickers 3 and CountVerticalSheet 2.
-                        For Sec = 1 To .ColumnCount - 1
+                        For Column = 1 To .ColumnCount - 1
 
-                            If .Item(Sec, Count - 1).Value = rEnums.LightStatus.TurnedOn Then
+                            If .Item(Column, Count - 1).Value = rEnums.LightStatus.TurnedOn Then
                                 CountVerticalSheet += 1
                                 Exit For
                             End If
