@@ -1047,7 +1047,7 @@ Public Class RTQuotesXLForm
         Dim NumberOfRecords As Integer
         Dim ItemSymbol As String = Nothing
         Dim ListUpSymbol As String = Nothing
-        Dim GenList As New List(Of Integer)
+        Dim ArrayRowsIndex As New List(Of Integer)
         Dim Count As Integer
         CheckDublicateTickers = False
 
@@ -1056,7 +1056,7 @@ Public Class RTQuotesXLForm
         ' already a key, and the Err handler below records that row. The first occurrence stays as
         ' the key and every later copy is reported.
         On Error GoTo Err
-        GenList.Clear()
+        ArrayRowsIndex.Clear()
 
         With myDataGridView
             ' Rows.Count - 1 leaves out the grid's trailing new-row placeholder. The same bound is
@@ -1075,14 +1075,14 @@ Public Class RTQuotesXLForm
             Next
         End With
 
-        If GenList.Count > 0 Then
+        If ArrayRowsIndex.Count > 0 Then
             Dim LText As String = Replace(textDublicateTickersInList, "'TEXTREPLICATE'", ListUpSymbol)
             ' Only Yes removes the repeated rows and lets quoting start. No and Cancel both stop
             ' the start.
             Dim Answer As MsgBoxResult = MsgBox(LText, vbYesNoCancel + vbCritical, "RTQuotesXL")
 
             If Answer = MsgBoxResult.Yes Then
-                DataGridDelDublicateRecord(myDataGridView, GenList)
+                DataGridDelDublicateRecord(myDataGridView, ArrayRowsIndex)
                 CheckDublicateTickers = True
             Else
                 CheckDublicateTickers = False
@@ -1094,10 +1094,10 @@ Public Class RTQuotesXLForm
 
 ' This runs once for each failed dic.Add. Count - 1 turns the one-based loop counter into the
 ' zero-based row index, and Resume Next carries on with the next row. Example: rows "aapl",
-' "MSFT", "AAPL" give GenList {2} and ListUpSymbol "AAPL, ".
+' "MSFT", "AAPL" give ArrayRowsIndex {2} and ListUpSymbol "AAPL, ".
 Err:
         Err.Clear()
-        GenList.Add(Count - 1)
+        ArrayRowsIndex.Add(Count - 1)
         ListUpSymbol = ListUpSymbol & ItemSymbol & ", "
         Resume Next
 
