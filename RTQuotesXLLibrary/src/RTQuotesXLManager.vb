@@ -1868,16 +1868,16 @@ line1:
             If index > 0 Then
                 Dim indexPerodUpdate1 As Integer = InStr(index, TitleRTQSheetName, textUpdate, vbTextCompare)
                 If indexPerodUpdate1 > 0 Then
-                    Dim TextUpdate As String
+                    Dim TextInterval As String
                     Dim indexPerodUpdate2 As Integer = 0
-                    indexPerodUpdate2 = InStr((index + Len(RTQuotesXLManager.textUpdate)), TitleRTQSheetName, textSek, vbTextCompare)
+                    indexPerodUpdate2 = InStr((index + Len(textUpdate)), TitleRTQSheetName, textSek, vbTextCompare)
                     If indexPerodUpdate2 > 0 Then
-                        TextUpdate = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(RTQuotesXLManager.textUpdate), indexPerodUpdate2 - (indexPerodUpdate1 + Len(RTQuotesXLManager.textUpdate)))
+                        TextInterval = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(textUpdate), indexPerodUpdate2 - (indexPerodUpdate1 + Len(textUpdate)))
                     Else
-                        TextUpdate = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(RTQuotesXLManager.textUpdate))
+                        TextInterval = Mid(TitleRTQSheetName, indexPerodUpdate1 + Len(textUpdate))
                     End If
-                    If IsNumeric(TextUpdate) Then
-                        UpdateSheet = CInt(TextUpdate)
+                    If IsNumeric(TextInterval) Then
+                        UpdateSheet = CInt(TextInterval)
                         Return True
                     End If
 
