@@ -784,11 +784,11 @@ Public Class RTQuotesXLManager
     ''' Copies the array into a new list, so the downloader gets its own list rather than the shared
     ''' array.
     ''' </summary>
-    Private Function ArrayToList(ByRef ArrayList() As String) As List(Of String)
+    Private Function ArrayToList(ByRef myArray() As String) As List(Of String)
         Dim myArrayList As New List(Of String)
         With myArrayList
-            For I As Integer = LBound(ArrayList) To UBound(ArrayList)
-                .Add(ArrayList(I))
+            For I As Integer = LBound(myArray) To UBound(myArray)
+                .Add(myArray(I))
             Next
         End With
 
@@ -1358,7 +1358,7 @@ Public Class RTQuotesXLManager
     ''' "101" and 5 titles: rows 0 to 2 follow the string, row 3 gets TurnedOff because Mid returns
     ''' an empty string, and row 4 is left unset.
     ''' </summary>
-    Public Shared Function LoadCollectionOutputFields(ByRef myDataGridView As DataGridView, ByRef ArrayList() As String, ByRef strCheckedOutput As String, ByRef strCheckedOutputVertical As String) As Boolean
+    Public Shared Function LoadCollectionOutputFields(ByRef myDataGridView As DataGridView, ByRef myArray() As String, ByRef strCheckedOutput As String, ByRef strCheckedOutputVertical As String) As Boolean
         LoadCollectionOutputFields = False
         Try
             Dim I As Integer = 0
@@ -1371,8 +1371,8 @@ Public Class RTQuotesXLManager
                 .Rows.Clear()
                 Dim LenCheckedOutput As Integer = Len(strCheckedOutput)
                 Dim LenCheckedVerticalOutput As Integer = Len(strCheckedOutputVertical)
-                For Z As Long = LBound(ArrayList) To UBound(ArrayList)
-                    .Rows.Add(ArrayList(Z))
+                For Z As Long = LBound(myArray) To UBound(myArray)
+                    .Rows.Add(myArray(Z))
 
                     If Z <= LenCheckedOutput Then
                         If Mid(strCheckedOutput, Z + 1, 1) = "1" Then
@@ -1402,7 +1402,7 @@ Public Class RTQuotesXLManager
     ''' Same as LoadCollectionOutputFields, but the flag columns take Boolean values for checkbox
     ''' cells.
     ''' </summary>
-    Public Shared Function LoadCollectionShortOutputFields(ByRef myDataGridView As DataGridView, ByRef ArrayList() As String, ByRef strCheckedOutput As String, ByRef strCheckedOutputVertical As String) As Boolean
+    Public Shared Function LoadCollectionShortOutputFields(ByRef myDataGridView As DataGridView, ByRef myArray() As String, ByRef strCheckedOutput As String, ByRef strCheckedOutputVertical As String) As Boolean
         LoadCollectionShortOutputFields = False
         Try
             Dim I As Integer = 0
@@ -1415,8 +1415,8 @@ Public Class RTQuotesXLManager
                 .Rows.Clear()
                 Dim LenCheckedOutput As Integer = Len(strCheckedOutput)
                 Dim LenCheckedVerticalOutput As Integer = Len(strCheckedOutputVertical)
-                For Z As Long = LBound(ArrayList) To UBound(ArrayList)
-                    .Rows.Add(ArrayList(Z))
+                For Z As Long = LBound(myArray) To UBound(myArray)
+                    .Rows.Add(myArray(Z))
 
                     If Z <= LenCheckedOutput Then
                         If Mid(strCheckedOutput, Z + 1, 1) = "1" Then
@@ -1542,7 +1542,7 @@ Public Class RTQuotesXLManager
         End With
     End Sub
 
-    Public Shared Sub LoadCheckedListBox(ByRef myCheckedListBox As CheckedListBox, ByRef ArrayList() As String, ByRef strChecked As String)
+    Public Shared Sub LoadCheckedListBox(ByRef myCheckedListBox As CheckedListBox, ByRef myArray() As String, ByRef strChecked As String)
         Dim TextItemsArray As String = Nothing
         Dim Count1 As Long
         Dim countItems As Long
@@ -1552,8 +1552,8 @@ Public Class RTQuotesXLManager
             Dim LenStrChecked As Integer = Len(strChecked)
 
             'load list of source of data
-            For Count1 = LBound(ArrayList) To UBound(ArrayList)
-                .Items.Add(ArrayList(Count1))
+            For Count1 = LBound(myArray) To UBound(myArray)
+                .Items.Add(myArray(Count1))
             Next
 
             'set checked state
