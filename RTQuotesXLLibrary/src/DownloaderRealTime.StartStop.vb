@@ -218,10 +218,10 @@ Partial Public Class DownloaderRealTime
     ''' <summary>
     ''' Tickers string array for input
     ''' </summary>
-    ''' <param name="TypeSourseDate">Type of source data</param>
+    ''' <param name="SourceType">Type of source data</param>
     ''' <returns>System.List(Of System.String).</returns>
     ''' <remarks></remarks>
-    Private Function TickerArrayToList(ByRef TypeSourseDate As rEnums.TypeWebRequest) As List(Of String)
+    Private Function TickerArrayToList(ByRef SourceType As rEnums.TypeWebRequest) As List(Of String)
         ' A line looks like "T:a<TAB>b<TAB>1;c<TAB>d<TAB>0". T is the ticker, and only entries
         ' with exactly three parts whose third part is 1 go to T's history sheet, so here only a.
         ' Any exception, such as a non-numeric third part, returns Nothing, because result is set
@@ -267,7 +267,7 @@ Partial Public Class DownloaderRealTime
                                         numberColumnIter += 1
                                         Dim xField As rEnums.NaneFields = rEnums.IndexNameFieldColumn(field(0))
                                         listFields.Add(xField)
-                                        listNameColumnExcel.Add(RTQuotesXLManager.ReturnNameColumnField(field(0), TypeSourseDate))
+                                        listNameColumnExcel.Add(RTQuotesXLManager.ReturnNameColumnField(field(0), SourceType))
                                         listNumberFormatColumnExcel.Add(ReturnNumberFormatsField(xField))
                                         If ReturnFormatsChangeField(xField) Then
                                             listColumnChange.Add(numberColumnIter)

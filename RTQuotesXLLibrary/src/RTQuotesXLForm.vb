@@ -14,7 +14,7 @@ Public Class RTQuotesXLForm
     Dim FlagLoadItemCheck As Boolean = False
     Dim StartRealTimeValue As Boolean
     Private _DataGrid As Collections.ArrayList
-    Private _TypeSourseDate As rEnums.TypeWebRequest
+    Private _SourceType As rEnums.TypeWebRequest
     Private _CheckedField As String
     Private _CheckedFieldVertical As String
     Private _IntervalUpdate As Integer
@@ -37,12 +37,12 @@ Public Class RTQuotesXLForm
         End Set
     End Property
 
-    Public Property TypeSourseDate As rEnums.TypeWebRequest
+    Public Property SourceType As rEnums.TypeWebRequest
         Get
-            Return _TypeSourseDate
+            Return _SourceType
         End Get
         Set(value As rEnums.TypeWebRequest)
-            _TypeSourseDate = value
+            _SourceType = value
         End Set
     End Property
 
@@ -162,10 +162,10 @@ Public Class RTQuotesXLForm
                 CreateColumnsDataGridViewTickers()
                 DataGridViewTickers.Columns.Item(0).Frozen = True
                 ' A non-Nothing _CheckedField means the caller set CheckedField, DataGrid,
-                ' TypeSourseDate and IntervalUpdate before showing the form. Those values then
+                ' SourceType and IntervalUpdate before showing the form. Those values then
                 ' take precedence over My.Settings.
                 If Not _CheckedField Is Nothing Then
-                    LoadArrayToDataGridView(DataGridViewTickers, _DataGrid, lblCount, _TypeSourseDate)
+                    LoadArrayToDataGridView(DataGridViewTickers, _DataGrid, lblCount, _SourceType)
                     NumericUpDownUpdate.Value = _IntervalUpdate
                 Else
                     LoadArrayToDataGridView(DataGridViewTickers, .ArrayDataGridViev, lblCount, ComboBoxSourceOfData.SelectedIndex)
@@ -227,7 +227,7 @@ Public Class RTQuotesXLForm
         ' handler clears _CheckedField, and later loads come from the per-source settings.
         If Not _CheckedField Is Nothing Then
 
-            Select Case _TypeSourseDate
+            Select Case _SourceType
                 Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
 
                     LoadCollectionOutputFields(DataGridViewFields, ArrayYahoo15M, _CheckedField, _CheckedFieldVertical)

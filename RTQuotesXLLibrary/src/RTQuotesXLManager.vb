@@ -448,12 +448,12 @@ Public Class RTQuotesXLManager
     ''' Shows the full manager form. StartProcessValue mirrors whether the user chose to start. On
     ''' start, StartRealTime runs without arguments and reads the saved settings.
     ''' </summary>
-    Private Function FormManager(Optional ByRef _DataGrid As ArrayList = Nothing, Optional ByRef TypeSourseDate As TypeWebRequest = TypeWebRequest.WebYahooServerFree15mDelayedQuotes, Optional ByRef strCheckedField As String = Nothing, Optional ByRef strCheckedFieldVertical As String = Nothing, Optional ByRef IntervalUpdate As Integer = 0) As Boolean
+    Private Function FormManager(Optional ByRef _DataGrid As ArrayList = Nothing, Optional ByRef SourceType As TypeWebRequest = TypeWebRequest.WebYahooServerFree15mDelayedQuotes, Optional ByRef strCheckedField As String = Nothing, Optional ByRef strCheckedFieldVertical As String = Nothing, Optional ByRef IntervalUpdate As Integer = 0) As Boolean
         Dim myForm As New RTQuotesXLForm
         myForm.DataGrid = _DataGrid
         myForm.CheckedField = strCheckedField
         myForm.CheckedFieldVertical = strCheckedFieldVertical
-        myForm.TypeSourseDate = TypeSourseDate
+        myForm.SourceType = SourceType
         myForm.IntervalUpdate = IntervalUpdate
 
 
@@ -471,12 +471,12 @@ Public Class RTQuotesXLManager
     ''' Same as FormManager but with the short form. The ByRef values only prefill the dialog;
     ''' updating itself uses My.Settings.
     ''' </summary>
-    Private Function FormShortManager(Optional ByRef _DataGrid As ArrayList = Nothing, Optional ByRef TypeSourseDate As TypeWebRequest = TypeWebRequest.WebYahooServerFree15mDelayedQuotes, Optional ByRef strCheckedField As String = Nothing, Optional ByRef strCheckedFieldVertical As String = Nothing, Optional ByRef IntervalUpdate As Integer = 0) As Boolean
+    Private Function FormShortManager(Optional ByRef _DataGrid As ArrayList = Nothing, Optional ByRef SourceType As TypeWebRequest = TypeWebRequest.WebYahooServerFree15mDelayedQuotes, Optional ByRef strCheckedField As String = Nothing, Optional ByRef strCheckedFieldVertical As String = Nothing, Optional ByRef IntervalUpdate As Integer = 0) As Boolean
         Dim myForm As New RTQuotesXLShortForm
         myForm.DataGrid = _DataGrid
         myForm.CheckedField = strCheckedField
         myForm.CheckedFieldVertical = strCheckedFieldVertical
-        myForm.TypeSourseDate = TypeSourseDate
+        myForm.SourceType = SourceType
         myForm.IntervalUpdate = IntervalUpdate
 
 
@@ -646,7 +646,7 @@ Public Class RTQuotesXLManager
         End Try
     End Sub
 
-    Private Sub StartRealTime(Optional ByRef _DataGrid As ArrayList = Nothing, Optional ByRef TypeSourseDate As TypeWebRequest = TypeWebRequest.WebYahooServerFree15mDelayedQuotes, Optional ByRef strCheckedField As String = Nothing, Optional ByRef strCheckedFieldVertical As String = Nothing, Optional ByRef IntervalUpdate As Integer = 0)
+    Private Sub StartRealTime(Optional ByRef _DataGrid As ArrayList = Nothing, Optional ByRef SourceType As TypeWebRequest = TypeWebRequest.WebYahooServerFree15mDelayedQuotes, Optional ByRef strCheckedField As String = Nothing, Optional ByRef strCheckedFieldVertical As String = Nothing, Optional ByRef IntervalUpdate As Integer = 0)
 
         Try
             'create
@@ -659,9 +659,9 @@ Public Class RTQuotesXLManager
                 ' settings.
                 If _DataGrid IsNot Nothing Then
                     .TickerArray = _DataGrid
-                    .WebRequest = TypeSourseDate
+                    .WebRequest = SourceType
                     .IntervalUpdate = IntervalUpdate
-                    .TitleSourceOfData = TitleSourceOfData(TypeSourseDate) & textUpdate & IntervalUpdate & textSek
+                    .TitleSourceOfData = TitleSourceOfData(SourceType) & textUpdate & IntervalUpdate & textSek
                 Else
                     .TickerArray = My.Settings.ArrayDataGridViev
                     .WebRequest = My.Settings.SourceOfData
@@ -762,9 +762,9 @@ Public Class RTQuotesXLManager
         End Try
     End Sub
 
-    Private Function TitleSourceOfData(ByRef TypeSourseDate As TypeWebRequest) As String
+    Private Function TitleSourceOfData(ByRef SourceType As TypeWebRequest) As String
         TitleSourceOfData = Nothing
-        Select Case TypeSourseDate
+        Select Case SourceType
             Case TypeWebRequest.WebYahooServerFree15mDelayedQuotes
                 Return textYahooServerFree15mDelayedQuotes
             Case TypeWebRequest.WebYahooServerSummaryQuotes
@@ -849,7 +849,7 @@ Public Class RTQuotesXLManager
     ''' Loads only the tickers, the part of each record before the first ":". The field part is
     ''' ignored here.
     ''' </summary>
-    Public Shared Function LoadArrayToDataGridViewShort(ByRef myDataGridView As DataGridView, ByRef myArrayList As ArrayList, ByRef myLabelCount As Label, ByRef TypeSourseDate As TypeWebRequest) As Boolean
+    Public Shared Function LoadArrayToDataGridViewShort(ByRef myDataGridView As DataGridView, ByRef myArrayList As ArrayList, ByRef myLabelCount As Label, ByRef SourceType As TypeWebRequest) As Boolean
 
         Try
             With myDataGridView
@@ -891,7 +891,7 @@ Public Class RTQuotesXLManager
     ''' Loads tickers and on/off states from saved records. A ticker must not contain ":", because
     ''' the record is split on it.
     ''' </summary>
-    Public Shared Function LoadArrayToDataGridView(ByRef myDataGridView As DataGridView, ByRef myArrayList As ArrayList, ByRef myLabelCount As Label, ByRef TypeSourseDate As TypeWebRequest) As Boolean
+    Public Shared Function LoadArrayToDataGridView(ByRef myDataGridView As DataGridView, ByRef myArrayList As ArrayList, ByRef myLabelCount As Label, ByRef SourceType As TypeWebRequest) As Boolean
 
         Try
             Dim myIndexRows As Integer = 0
@@ -925,7 +925,7 @@ Public Class RTQuotesXLManager
                                             ' stored column number is ignored. Example:
                                             ' "MSFT:last<TAB>2<TAB>1;" on the 15-minute source
                                             ' turns on "Last Trade" in MSFT's row.
-                                            Indx = CheckDublicatNameColumnHeader(myDataGridView, ReturnNameColumnField(myArrayElements(0), TypeSourseDate))
+                                            Indx = CheckDublicatNameColumnHeader(myDataGridView, ReturnNameColumnField(myArrayElements(0), SourceType))
 
                                             If Indx > -1 Then
                                                 If CInt(myArrayElements(2)) = 1 Then
@@ -2133,7 +2133,7 @@ line1:
     ''' Restores the grid, source, field strings and interval from the active workbook's output
     ''' sheets.
     ''' </summary>
-    Private Function ObrabotkaActiveWorkBook(ByRef _DataGrid As ArrayList, ByRef TypeSourseDate As TypeWebRequest, ByRef strChecked As String, ByRef strCheckedVertical As String, ByRef IntervalUpdate As Integer) As Boolean
+    Private Function ObrabotkaActiveWorkBook(ByRef _DataGrid As ArrayList, ByRef SourceType As TypeWebRequest, ByRef strChecked As String, ByRef strCheckedVertical As String, ByRef IntervalUpdate As Integer) As Boolean
         ObrabotkaActiveWorkBook = False
         Dim UpdateSheet As Integer
         Try
@@ -2143,14 +2143,14 @@ line1:
             ' already be filled; for example, the source is set from the title even when a later
             ' step fails.
             If FindSheetName(My.Settings.OutputSheetName) Then
-                If ObrabotkaTitleRTQSheetName(TypeSourseDate, UpdateSheet) Then
+                If ObrabotkaTitleRTQSheetName(SourceType, UpdateSheet) Then
                     If ObrabotkaColumnRTQSheet(list, listUroven) Then
 
-                        If CheckListColumnAndReturnArrayList(list, listUroven, TypeSourseDate, _DataGrid) Then
-                            strChecked = ListColumnToString(listUroven, TypeSourseDate)
+                        If CheckListColumnAndReturnArrayList(list, listUroven, SourceType, _DataGrid) Then
+                            strChecked = ListColumnToString(listUroven, SourceType)
                             ' The vertical string is sized to the horizontal one, so both hold one
                             ' flag per entry of the source's display array.
-                            strCheckedVertical = ListColumnToStringVerticall(_DataGrid, Len(strChecked), TypeSourseDate)
+                            strCheckedVertical = ListColumnToStringVerticall(_DataGrid, Len(strChecked), SourceType)
                             IntervalUpdate = UpdateSheet
 
                             Return True

@@ -23,7 +23,7 @@ Public Class RTQuotesXLShortForm
     Private FlagLoadItemCheck As Boolean = False
     Private StartRealTimeValue As Boolean
     Private _DataGrid As ArrayList
-    Private _TypeSourseDate As rEnums.TypeWebRequest
+    Private _SourceType As rEnums.TypeWebRequest
     Private _CheckedField As String
     Private _CheckedFieldVertical As String
     Private _IntervalUpdate As Integer
@@ -49,18 +49,18 @@ Public Class RTQuotesXLShortForm
         End Set
     End Property
 
-    Public Property TypeSourseDate() As rEnums.TypeWebRequest
+    Public Property SourceType() As rEnums.TypeWebRequest
         Get
-            Return _TypeSourseDate
+            Return _SourceType
         End Get
         Set(ByVal value As rEnums.TypeWebRequest)
-            _TypeSourseDate = value
+            _SourceType = value
         End Set
     End Property
 
     ''' <summary>
     ''' Setting this to a non-Nothing value before the form is shown makes LoadAppSettings use
-    ''' DataGrid, TypeSourseDate, the checked-field strings and IntervalUpdate instead of
+    ''' DataGrid, SourceType, the checked-field strings and IntervalUpdate instead of
     ''' My.Settings.
     ''' </summary>
     Public Property CheckedField() As String
@@ -161,7 +161,7 @@ Public Class RTQuotesXLShortForm
             ' properties. In that case tickers and field checks come from those properties, not
             ' from My.Settings.
             If _CheckedField IsNot Nothing Then
-                RTQuotesXLManager.LoadArrayToDataGridViewShort(DataGridViewTickers, _DataGrid, lblCount, _TypeSourseDate)
+                RTQuotesXLManager.LoadArrayToDataGridViewShort(DataGridViewTickers, _DataGrid, lblCount, _SourceType)
                 If _IntervalUpdate = 0 Then
                     ' Minutes map to list indices in item order: 1→0, 5→1, 15→2, 30→3, 60→4.
                     ' Example: a saved 15 selects index 2. SaveAppSettings applies the inverse
@@ -253,7 +253,7 @@ Public Class RTQuotesXLShortForm
     Private Sub LoadCheckListBoxFieldsOutput()
 
         If _CheckedField IsNot Nothing Then
-            Select Case _TypeSourseDate
+            Select Case _SourceType
                 Case rEnums.TypeWebRequest.WebYahooServerFree15mDelayedQuotes
                     RTQuotesXLManager.LoadCollectionShortOutputFields(DataGridViewFields, RTQuotesXLManager.ArrayYahoo15M, _CheckedField, _CheckedFieldVertical)
                 Case rEnums.TypeWebRequest.WebYahooServerSummaryQuotes
